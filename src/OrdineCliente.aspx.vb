@@ -1,6 +1,6 @@
 Imports System.Globalization
 Imports System.Web
-Imports Crono
+Imports Sydadex
 Imports Telerik.Web.UI
 
 Public Class OrdineCliente
@@ -159,7 +159,7 @@ Public Class OrdineCliente
             Dim ret As DataTable = Nothing
 
             If Session("dtOrdine") Is Nothing Then
-                Dim fn As String = Me.Server.MapPath(String.Format("~\Tmp\Ordine_{0}.xml", IDOrdineTMP))
+                Dim fn As String = Me.Server.MapPath(String.Format("~\Tmp\Ordine_{0}.xml", IDOrdineTMP).Replace("\"c, "/"c))
                 If System.IO.File.Exists(fn) Then
                     ret = New DataTable
                     ret.ReadXml(fn)
@@ -173,7 +173,7 @@ Public Class OrdineCliente
         End Get
         Set(ByVal value As DataTable)
             Session("dtOrdine") = value
-            Dim fn As String = Me.Server.MapPath(String.Format("~\Tmp\Ordine_{0}.xml", IDOrdineTMP))
+            Dim fn As String = Me.Server.MapPath(String.Format("~\Tmp\Ordine_{0}.xml", IDOrdineTMP).Replace("\"c, "/"c))
             If System.IO.File.Exists(fn) Then
                 System.IO.File.Delete(fn)
             End If
@@ -221,7 +221,7 @@ Public Class OrdineCliente
     Private Sub rgOrdine_BatchEditCommand(sender As Object, e As GridBatchEditingEventArgs) Handles rgOrdine.BatchEditCommand
         Dim dt As DataTable = Me.DataTableOrdine
 
-        Crono.Shared.Log.WriteLog(Crono.Shared.Log.LevelType.Aziende, Crono.Shared.Log.LoggerType.Log4Net, $"rgOrdine_BatchEditCommand {e.Commands.Count}", Nothing, Nothing)
+        Sydadex.Shared.Log.WriteLog(Sydadex.Shared.Log.LevelType.Aziende, Sydadex.Shared.Log.LoggerType.Log4Net, $"rgOrdine_BatchEditCommand {e.Commands.Count}", Nothing, Nothing)
 
         For Each command As GridBatchEditingCommand In e.Commands
             Dim newValues As Hashtable = command.NewValues
@@ -244,7 +244,7 @@ Public Class OrdineCliente
             End If
 
             ImponibileRiga = CalcolaImponibileRiga(dr, QuantitaCorpo, QtaMisura)
-            TotaleRiga = Crono.Shared.MathFunctions.PiuIVA(ImponibileRiga, CDec(dr("AliquotaIVA")), 2)
+            TotaleRiga = Sydadex.Shared.MathFunctions.PiuIVA(ImponibileRiga, CDec(dr("AliquotaIVA")), 2)
 
             dr("Nota") = If(newValues("Nota") Is Nothing, String.Empty, newValues("Nota").ToString.Trim)
             dr("Quantita") = Quantita
@@ -254,7 +254,7 @@ Public Class OrdineCliente
             dr("Totale") = TotaleRiga
             dr("FLOrdinato") = ((Quantita <> 0) OrElse (QtaMisura <> 0))
 
-            Crono.Shared.Log.WriteLog(Crono.Shared.Log.LevelType.Aziende, Crono.Shared.Log.LoggerType.Log4Net, $"rgOrdine_BatchEditCommand: ID:{IDArt} - Qta:{Quantita} - QtaMisrua:{QtaMisura} - Totale:{TotaleRiga}", Nothing, Nothing)
+            Sydadex.Shared.Log.WriteLog(Sydadex.Shared.Log.LevelType.Aziende, Sydadex.Shared.Log.LoggerType.Log4Net, $"rgOrdine_BatchEditCommand: ID:{IDArt} - Qta:{Quantita} - QtaMisrua:{QtaMisura} - Totale:{TotaleRiga}", Nothing, Nothing)
         Next
         dt.AcceptChanges()
         Me.DataTableOrdine = dt
@@ -304,12 +304,12 @@ Public Class OrdineCliente
     End Sub
 
     Private Sub ShowReport(ReportFullFileName As String, ReportParams As ReportParam(), Optional NumCopie As Short = 1)
-        Dim RelReportFilePath As String = String.Format("~\RptFiles\RPT{0}.pdf", Crono.Shared.Stringhe.Base36Encode(Long.Parse(Now.ToString("yyMMddHHmmssfffff"))))
-        Dim ReportFilePath As String = Server.MapPath(RelReportFilePath)
+        Dim RelReportFilePath As String = String.Format("~\RptFiles\RPT{0}.pdf", Sydadex.Shared.Stringhe.Base36Encode(Long.Parse(Now.ToString("yyMMddHHmmssfffff"))))
+        Dim ReportFilePath As String = Server.MapPath(RelReportFilePath.Replace("\"c, "/"c))
 
         Dim Report As New FastReport.Report
 
-        Report.Load(Server.MapPath(ReportFullFileName))
+        Report.Load(Server.MapPath(ReportFullFileName.Replace("\"c, "/"c)))
         Report.Report.Dictionary.Connections(0).ConnectionString = My.Settings.DBParams.ConnString(200, 60)
         For Each p As ReportParam In ReportParams
             Report.Report.SetParameterValue(p.Name, p.Value)
@@ -579,8 +579,8 @@ Public Class OrdineCliente
     End Sub
 
     Private Sub Close()
-        Me.IDOrdineTMP = 0
         Me.DataTableOrdine = Nothing
+        Me.IDOrdineTMP = 0
         Response.Redirect("OrdiniClienti.aspx")
     End Sub
 #End Region
@@ -622,12 +622,12 @@ Public Class OrdineCliente
     End Function
 
     Private Sub InitUIMsg()
-        Dim Lingua As Crono.Base.Enumerati.Lingua = Me._PageMethods.GetLinguaClienteFatt(Me.Session)
+        Dim Lingua As Sydadex.Base.Enumerati.Lingua = Me._PageMethods.GetLinguaClienteFatt(Me.Session)
         Me.Page.ClientScript.RegisterHiddenField("hfMsg_WarnOrdineModificheNonSalvate", Me._PageMethods.GetLocString(20000048, Lingua, Me.Session, "<br>"))
     End Sub
 
     Private Sub InitUI()
-        Dim Lingua As Crono.Base.Enumerati.Lingua = Me._PageMethods.GetLinguaClienteFatt(Me.Session)
+        Dim Lingua As Sydadex.Base.Enumerati.Lingua = Me._PageMethods.GetLinguaClienteFatt(Me.Session)
         Dim tbItems As RadToolBarItemCollection = Me.rtbMain.Items
 
         tbItems.FindItemByValue("Save").Text = Me._PageMethods.GetLocString(10000037, Lingua, Me.Session, "<br>")
@@ -689,7 +689,7 @@ Public Class OrdineCliente
 
     Private Sub Page_Init(sender As Object, e As EventArgs) Handles Me.Init
         If Me.Session("IDClienteFatt") Is Nothing OrElse CInt(Me.Session("IDClienteFatt")).Equals(0) Then
-            Me.Response.Redirect($"~\LoginCliente.aspx?ReturnUrl=~%2fProtected%2fOrdineClienti.aspx?ID={Me.IDDocVendTestata}")
+            Me.Response.Redirect($"~\LoginCliente.aspx?ReturnUrl=~%2fProtected%2fOrdineCliente.aspx?ID={Me.IDDocVendTestata}")
             Exit Sub
         End If
 
@@ -707,7 +707,7 @@ Public Class OrdineCliente
             Dim IDDocVendTestata As Long = If(Me.Request.QueryString("ID") Is Nothing, -1, CLng(Me.Request.QueryString("ID")))
             Me.IDDocVendTestata = IDDocVendTestata
 
-            Me.EnableOrdiniPezzi = Me._PageMethods.GetConfigurazioni(Me.Application).GetValBoolean(Crono.Settings.Configurazioni.TipoConf.PortaleB2B, 1, False)
+            Me.EnableOrdiniPezzi = Me._PageMethods.GetConfigurazioni(Me.Application).GetValBoolean(Sydadex.Settings.Configurazioni.TipoConf.PortaleB2B, 1, False)
 
             Me.IDOrdineTMP = CLng(Me._IDClienteFatt * 1000000000000000) + Long.Parse(Now.ToString("yyMMddHHmmssfff"))
 

@@ -1,0 +1,8 @@
+#!/usr/bin/env bash
+# Builds, brings up MariaDB (sample data reloaded) and the site on TEST_PORT, runs the tests, stops the site.
+set -uo pipefail
+ROOT=$(cd "$(dirname "$0")/.." && pwd)
+export PORT=${TEST_PORT:-18080} RESET_DB=1
+trap 'bash "$ROOT/scripts/stop.sh"' EXIT
+bash "$ROOT/scripts/start.sh" || exit 1
+LORVETO_URL="http://127.0.0.1:$PORT/" mono "$ROOT/tests/LorveTo.Tests/bin/Debug/net48/LorveTo.Tests.exe"
