@@ -23,7 +23,7 @@
             <telerik:RadLabel ID="lblWaitMsg" runat="server" Text="&#8987; ..." />
         </asp:Panel>
     </telerik:RadWindow>
-    <telerik:RadWindow ID="rwLogin" runat="server" Width="380px" VisibleOnPageLoad="true" Modal="false" Behaviors="None">
+    <telerik:RadWindow ID="rwLogin" runat="server" Title="Login" Width="380px" VisibleOnPageLoad="true" Modal="false" Behaviors="None">
         <asp:Panel ID="Panel2" runat="server" CssClass="login">
             <asp:Image ID="img" runat="server" ImageUrl="~/Images/LogoLogin.png" AlternateText="" />
             <table>

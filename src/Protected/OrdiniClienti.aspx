@@ -1,4 +1,4 @@
-<%@ Page Title="" MasterPageFile="~/Site.Master" AutoEventWireup="false" CodeBehind="OrdiniClienti.aspx.vb" Inherits="LorveTo.OrdiniClienti" %>
+<%@ Page Title="" MasterPageFile="~/Site.Master" AutoEventWireup="false" ValidateRequest="false" CodeBehind="OrdiniClienti.aspx.vb" Inherits="LorveTo.OrdiniClienti" %>
 <%-- Orders list. The toolbar is handled here on the client (nothing posts back): New, Edit (selected row), Close.
      Paging posts back to the grid (OrdiniClienti.aspx.vb loads one page per request). --%>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">
@@ -9,8 +9,8 @@
                 switch (args.get_item().get_value()) {
                     case 'New':
                         if ($find('rgDestinazioni').rowCount() > 0) { $find('rwDestinazioni').show(); break; }
-                        var d = destinationOfLogin();
-                        location.href = 'OrdineCliente.aspx' + (d ? '?IDClienteFattDest=' + encodeURIComponent(d) : '');
+                        var d = <%= IDClienteFattDest %>;
+                        location.href = 'OrdineCliente.aspx' + (d != -1 ? '?IDClienteFattDest=' + d : '');
                         break;
                     case 'Edit':
                         var k = $find('rgOrdini').selectedKey();
@@ -22,16 +22,6 @@
                         location.href = '../LoginCliente.aspx';
                         break;
                 }
-            }
-            // The destination of a destination login. The page renders no field for it; the list filter that
-            // OrdiniClienti.aspx.vb keeps in ViewState("Filtro") names it only for such a login, and every order
-            // row of such a login carries it (ClientDataKeyNames).
-            function destinationOfLogin() {
-                try {
-                    var m = /IDClienteFattDest = (\d+)/.exec(atob(Rad.val('__VIEWSTATE')));
-                    if (m) return m[1];
-                } catch (e) { }
-                return null;
             }
             function rbDlgWarnConferma_Clicked(sender, args) { $find('rwDlgWarn').close(); }
             function rbSelCliFattDestOK_Clicked(sender, args) {

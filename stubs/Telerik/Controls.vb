@@ -60,7 +60,7 @@ Public Class RadWindow
     Protected Overrides Sub Render(w As HtmlTextWriter)
         w.Write("<div id=""{0}"" data-sid=""{1}"" data-rad=""window"" class=""rw{2}"" style=""display:{3}"">",
                 ClientID, ID, If(Modal, " rwModal", ""), If(VisibleOnPageLoad, "block", "none"))
-        w.Write("<div class=""rwBox {0}"" style=""width:{1};height:{2}"">", CssClass, Width, Height)
+        w.Write("<div class=""rwBox {0}"" style=""{1}{2}"">", CssClass, If(Width.IsEmpty, "", "width:" & Width.ToString() & ";"), If(Height.IsEmpty, "", "height:" & Height.ToString()))
         w.Write("<div class=""rwTitle"">{0}{1}</div><div class=""rwContent"">", HttpUtility.HtmlEncode(Title),
                 If(Behaviors = "None", "", "<a class=""rwClose"" href=""#"">&#x2715;</a>"))
         RenderChildren(w)
@@ -113,6 +113,7 @@ Public Class RadImageButton
     Inherits ImageButton
     Implements IPostBackEventHandler
 
+    Public Shadows Property Text As String = ""
     Public Property OnClientClicked As String = ""
     Public Shadows Event Click(sender As Object, e As ImageButtonClickEventArgs)
 

@@ -3,8 +3,8 @@
 '   handlers see MasterTableView.Items. Rebind() after that binds again.
 ' - Paging: AllowPaging with PageSize; AllowCustomPaging pages over VirtualItemCount. A pager link posts back
 '   __doPostBack(grid UniqueID, "Page$<zero-based index>") and raises PageIndexChanged.
-' - Rows: <tr data-key="<DataKeyNames values joined by |>"> plus data-<name> for ClientDataKeyNames; a click
-'   selects the row on the client ($find(grid).selectedKey()).
+' - Rows: <tr data-key="<DataKeyNames values joined by |>">; a click selects the row on the client
+'   ($find(grid).selectedKey()).
 ' - Filter row (AllowFilteringByColumn): inputs "<UniqueID>$fv$<column>" (value) and "<UniqueID>$ff$<column>"
 '   (GridKnownFunction name) set the columns' CurrentFilterValue/Function on postback; the bound DataTable or
 '   DataView is filtered by them and by FilterExpression (DataView RowFilter syntax).
@@ -22,13 +22,7 @@ End Enum
 Public Enum GridKnownFunction
     NoFilter
     Contains
-    DoesNotContain
-    StartsWith
-    EndsWith
     EqualTo
-    NotEqualTo
-    GreaterThan
-    LessThan
 End Enum
 
 Public MustInherit Class GridColumn
@@ -109,8 +103,6 @@ Public Class GridTableView
 
     <ComponentModel.TypeConverter(GetType(StringArrayConverter))>
     Public Property DataKeyNames As String() = {}
-    <ComponentModel.TypeConverter(GetType(StringArrayConverter))>
-    Public Property ClientDataKeyNames As String() = {}
     Public Property EditMode As GridEditMode
     <PersistenceMode(PersistenceMode.InnerProperty)>
     Public ReadOnly Property Columns As New GridColumnCollection
@@ -194,7 +186,6 @@ End Class
 
 Public Class GridBatchEditingCommand
     Public ReadOnly Property NewValues As New Hashtable
-    Public ReadOnly Property OldValues As New Hashtable
     Public ReadOnly Property Item As New GridDataItem
 End Class
 
@@ -337,9 +328,6 @@ Public Class RadGrid
                 it.Values(c.UniqueName) = v
                 it.SetCell(c.UniqueName, c.Format(v, Culture))
             Next
-            For Each k In MasterTableView.ClientDataKeyNames
-                it.Values("data-" & k) = GetValue(o, k)
-            Next
             MasterTableView.Items.Add(it)
             _orig.Add({it.Key}.Concat(_editCols.Select(Function(n) EditText(it.Values(n)))).ToArray())
             RaiseEvent ItemCreated(Me, New GridItemEventArgs(it))
@@ -367,16 +355,12 @@ Public Class RadGrid
             If c.CurrentFilterFunction = GridKnownFunction.NoFilter OrElse String.IsNullOrEmpty(v) OrElse Not t.Columns.Contains(c.Field) Then Continue For
             Dim n = "[" & c.Field & "]", s = "CONVERT(" & n & ", 'System.String')"
             Dim lk = String.Concat(v.Select(Function(ch) If("*%[]".Contains(ch), "[" & ch & "]", If(ch = "'"c, "''", ch.ToString()))))
-            Select Case c.CurrentFilterFunction
-                Case GridKnownFunction.Contains : parts.Add(s & " LIKE '*" & lk & "*'")
-                Case GridKnownFunction.DoesNotContain : parts.Add(s & " NOT LIKE '*" & lk & "*'")
-                Case GridKnownFunction.StartsWith : parts.Add(s & " LIKE '" & lk & "*'")
-                Case GridKnownFunction.EndsWith : parts.Add(s & " LIKE '*" & lk & "'")
-                Case Else
-                    Dim op = {"=", "<>", ">", "<"}(c.CurrentFilterFunction - GridKnownFunction.EqualTo)
-                    Dim lit = TypedLiteral(t.Columns(c.Field).DataType, v)
-                    parts.Add(If(lit Is Nothing, s & " " & op & " '" & v.Replace("'", "''") & "'", n & " " & op & " " & lit))
-            End Select
+            If c.CurrentFilterFunction = GridKnownFunction.Contains Then
+                parts.Add(s & " LIKE '*" & lk & "*'")
+            Else
+                Dim lit = TypedLiteral(t.Columns(c.Field).DataType, v)
+                parts.Add(If(lit Is Nothing, s & " = '" & v.Replace("'", "''") & "'", n & " = " & lit))
+            End If
         Next
         Return String.Join(" AND ", parts)
     End Function
@@ -425,8 +409,7 @@ Public Class RadGrid
                 Dim name = If(c.Field <> "", c.Field, c.UniqueName)
                 Dim posted = If(values(UniqueID & "$b$" & r(0) & "$" & c.UniqueName), r(j + 1))
                 cmd.NewValues(name) = c.Parse(posted)
-                cmd.OldValues(name) = c.Parse(r(j + 1))
-                If Not Equals(cmd.NewValues(name), cmd.OldValues(name)) Then changed = True
+                If Not Equals(cmd.NewValues(name), c.Parse(r(j + 1))) Then changed = True
             Next
             If Not changed Then Continue For
             Dim keys = r(0).Split("|"c)
@@ -483,11 +466,7 @@ Public Class RadGrid
         End If
         w.Write("</thead><tbody>")
         For Each it In MasterTableView.Items
-            w.Write("<tr class=""{0}"" data-key=""{1}""", If(it.ItemIndex Mod 2 = 0, "rgRow", "rgAltRow"), Enc(it.Key))
-            For Each k In MasterTableView.ClientDataKeyNames
-                w.Write(" data-{0}=""{1}""", k.ToLowerInvariant(), Enc(Convert.ToString(it.Values("data-" & k), CultureInfo.InvariantCulture)))
-            Next
-            w.Write(">")
+            w.Write("<tr class=""{0}"" data-key=""{1}"">", If(it.ItemIndex Mod 2 = 0, "rgRow", "rgAltRow"), Enc(it.Key))
             For Each c In cols
                 w.Write(If(c.IsNumber, "<td class=""rgNum"">", "<td>"))
                 If _editCols.Contains(c.UniqueName) Then

@@ -1,6 +1,6 @@
 /* Stand-in for Telerik UI for ASP.NET AJAX: the client script of the stand-in controls, rendered inline by
    RadScriptManager. $find(id) takes a client id or a server ID and gives windows show()/close(), grids
-   rowCount()/selectedKey()/rowValue()/isDirty()/setEditable()/setFilter(), toolbars postBack(value).
+   rowCount()/selectedKey()/isDirty()/setEditable()/setFilter(), toolbars postBack(value).
    Rad.onSubmit(fn) runs fn before every submit (button or __doPostBack). */
 var Rad = {
   z: 1000, hooks: [],
@@ -28,7 +28,7 @@ var Rad = {
 };
 function $find(id) {
   var e = Rad.el(id); if (!e) return null;
-  var o = { get_element: function () { return e; } }, t = e.getAttribute('data-rad');
+  var o = {}, t = e.getAttribute('data-rad');
   if (t == 'window') {
     o.show = function () { e.style.display = 'block'; e.style.zIndex = ++Rad.z; };
     o.close = function () { e.style.display = 'none'; };
@@ -36,7 +36,6 @@ function $find(id) {
     var q = function (s) { return e.querySelectorAll(s); };
     o.rowCount = function () { return q('tr[data-key]').length; };
     o.selectedKey = function () { var r = e.querySelector('tr.rgSelectedRow'); return r ? r.getAttribute('data-key') : null; };
-    o.rowValue = function (i, name) { var r = q('tr[data-key]')[i]; return r ? r.getAttribute('data-' + name.toLowerCase()) : null; };
     o.isDirty = function () { var l = q('input.rgBatch'); for (var i = 0; i < l.length; i++) if (!l[i].disabled && Rad.changed(l[i])) return true; return false; };
     o.setEditable = function (b) { var l = q('input.rgBatch'); for (var i = 0; i < l.length; i++) l[i].disabled = !b; };
     o.setFilter = function (col, value, fn) {

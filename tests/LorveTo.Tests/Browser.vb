@@ -1,5 +1,5 @@
 ' A cookie-keeping HTTP client that reads the last page's form and posts it back as a browser would.
-Public Class Browser
+Partial Public Class Browser
 
     Public Shared ReadOnly BaseUrl As New Uri(If(Environment.GetEnvironmentVariable("LORVETO_URL"), "http://127.0.0.1:8080/"))
     Private ReadOnly _Client As HttpClient
@@ -64,6 +64,20 @@ Public Class Browser
     Private Shared Function Attr(tag As String, name As String) As String
         Dim m = Regex.Match(tag, "\b" & name & "=""([^""]*)""", RegexOptions.IgnoreCase)
         Return If(m.Success, m.Groups(1).Value, Nothing)
+    End Function
+
+End Class
+
+Partial Public Class Browser
+
+    ''' <summary>The row keys (data-key) of a grid of the last page, in the order shown.</summary>
+    Public Function GridKeys(gridId As String) As List(Of String)
+        Dim start = Html.IndexOf("_" & gridId & """")
+        Check(start > 0, $"no grid {gridId} on {Url}")
+        Dim part = Html.Substring(start)
+        Dim other = part.IndexOf("data-rad=""grid""", part.IndexOf("data-rad=""grid""") + 1)
+        If other > 0 Then part = part.Substring(0, other)
+        Return Regex.Matches(part, "<tr[^>]*data-key=""([^""]*)""").Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToList()
     End Function
 
 End Class

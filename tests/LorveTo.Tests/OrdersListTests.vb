@@ -1,0 +1,30 @@
+' Job 3: the orders list of Protected/OrdiniClienti.aspx.
+Public Class OrdersListTests
+
+    Private Shared Function OrderIDs(where As String, ParamArray values() As Object) As List(Of String)
+        Return Db.Table("SELECT t.IDDocVendTestata FROM DocVendTestate t WHERE t.CodTipo = 2 AND " & where &
+                        " ORDER BY t.Data DESC, t.Numero DESC", values).Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToList()
+    End Function
+
+    Public Shared Sub CustomerSeesItsOrdersNewestFirstPageByPage()
+        Dim expected = OrderIDs("t.IDClienteFatt = @p0", 1)
+        Check(expected.Count > 10, "the sample customer has more orders than one page")
+        Dim b = Site.Login("C001", "bar001")
+        Check(b.GridKeys("rgOrdini").SequenceEqual(expected.Take(10)), "page 1 holds the ten newest orders")
+        Check(b.Html.Contains(Db.Text(10000111, 1)), "destination column shown to a customer with destinations")
+        b.Post(New Dictionary(Of String, String), b.Field("rgOrdini"), "Page$1")
+        Check(b.GridKeys("rgOrdini").SequenceEqual(expected.Skip(10).Take(10)), "page 2 holds the next orders")
+    End Sub
+
+    Public Shared Sub DestinationLoginSeesOnlyItsOrders()
+        Dim b As New Browser
+        b.Get("Protected/OrdiniClienti.aspx")
+        Check(b.Url.AbsolutePath.EndsWith("/LoginCliente.aspx") AndAlso b.Url.Query.Contains("ReturnUrl"), "no session: login with ReturnUrl")
+        b.Post(New Dictionary(Of String, String) From {{"txtUserName", "C001-D01"}, {"txtUserPwd", "duomo01"}}, b.Field("rbConferma"))
+        Check(b.Url.AbsolutePath.EndsWith("/Protected/OrdiniClienti.aspx"), "back to the list after login")
+        Check(b.GridKeys("rgOrdini").SequenceEqual(OrderIDs("t.IDClienteFattDest = @p0", 1).Take(10)), "only the destination's orders")
+        Check(Not b.Html.Contains(Db.Text(10000111, 1)), "no destination column for a destination login")
+        Check(b.GridKeys("rgDestinazioni").Count = 0, "no destinations to choose")
+    End Sub
+
+End Class
