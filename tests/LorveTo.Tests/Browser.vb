@@ -22,9 +22,9 @@ Partial Public Class Browser
         Return Read(_Client.GetAsync(New Uri(BaseUrl, path)).Result)
     End Function
 
-    ''' <summary>The full name of the form field whose name ends with the control's ID.</summary>
+    ''' <summary>The UniqueID of a control of the last page (a form field's name or a postback target).</summary>
     Public Function Field(id As String) As String
-        Dim m = Regex.Match(Html, "name=""([^""]*\$" & Regex.Escape(id) & ")""")
+        Dim m = Regex.Match(Html, "(?:name=""|data-uid=""|__doPostBack\((?:&#39;|'))([^""'&]*\$" & Regex.Escape(id) & ")[""'&]")
         Check(m.Success, $"no field {id} on {Url}")
         Return m.Groups(1).Value
     End Function
