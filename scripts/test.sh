@@ -5,4 +5,4 @@ ROOT=$(cd "$(dirname "$0")/.." && pwd)
 export PORT=${TEST_PORT:-18080} RESET_DB=1
 trap 'bash "$ROOT/scripts/stop.sh"' EXIT
 bash "$ROOT/scripts/start.sh" || exit 1
-LORVETO_URL="http://127.0.0.1:$PORT/" mono "$ROOT/tests/LorveTo.Tests/bin/Debug/net48/LorveTo.Tests.exe"
+LORVETO_URL="http://127.0.0.1:$PORT/" LORVETO_ROOT="$ROOT" mono "$ROOT/tests/LorveTo.Tests/bin/Debug/net48/LorveTo.Tests.exe"

@@ -26,22 +26,27 @@ Public Class OrderFormTests
 
     Public Shared Sub NewOrderIsSavedWithItsRowsAndConfirmed()
         Dim guide = OrderFormTests.Guide(2)
-        Dim b = Site.Login("C002", "green002", "en-GB")
+        Dim b As New Browser("en-GB")
         b.Get("Protected/OrdineCliente.aspx")
+        b.Post(New Dictionary(Of String, String) From {{"txtUserName", "C002"}, {"txtUserPwd", "green002"}}, b.Field("rbConferma"))
+        Check(b.Url.AbsolutePath.EndsWith("/Protected/OrdineCliente.aspx"), "login leads back to the order form")
         Check(b.GridKeys("rgOrdine").SequenceEqual(guide.Keys), "the guide of the customer's articles")
-        Toolbar(b, "Save", Edits(b, "1", "Quantita", "2", "1", "Nota", "urgent", "6", "QtaMisura", "2.5"))
+        Check(b.Html.Contains($">{CDec(guide("3")("PrezzoVend")):N2}<".Replace(",", ".")), "English customers' prices in en-GB")
+        Toolbar(b, "Save", Edits(b, "1", "Quantita", "2", "1", "Nota", "urgent", "5", "QtaMisura", "1.2", "6", "QtaMisura", "2.5"))
         Check(b.Html.Contains("Ordine Salvato.") AndAlso b.Html.Contains("Images/Dialogs/Info48.png"), "saved dialog")
         Dim id = CLng(b.Form()(b.Field("hfIDDocVendTestata")))
         Dim head = Db.Table("SELECT * FROM DocVendTestate t WHERE t.IDDocVendTestata = @p0", id).Rows(0)
         Check(b.Html.Contains(String.Format(Db.Text(10000096, 2), head("Numero"), Date.Today.ToString("dd/MM/yyyy"))), "title with the new number")
 
-        ' ART001: 2 packs of 6 pieces at the discounted price; ART006: sold by measure only, 2.5 kg make one piece.
+        ' ART001: 2 packs of 6 pieces at the discounted price; ART005: by measure, counted in pieces, 1.2 kg of one
+        ' piece with no pieces given; ART006: sold by measure only, 2.5 kg make one piece.
         Dim expected = {(Art:="1", Qty:=2, Misura:=0D, Amount:=CDec(guide("1")("PrezzoVendNetto")) * 12),
+                        (Art:="5", Qty:=0, Misura:=1.2D, Amount:=CDec(guide("5")("PrezzoVendNetto")) * 1.2D),
                         (Art:="6", Qty:=1, Misura:=2.5D, Amount:=CDec(guide("6")("PrezzoVendNetto")) * 2.5D)}
         Dim rows = Db.Table("SELECT * FROM DocVendRighe r WHERE r.IDDocVendTestata = @p0 ORDER BY r.IDArt", id).Rows
-        Check(rows.Count = 2, "two rows stored")
+        Check(rows.Count = 3, "three rows stored")
         Dim tax = 0D
-        For i = 0 To 1
+        For i = 0 To 2
             Dim e = expected(i), r = rows(i)
             Check(r("IDArt").ToString() = e.Art AndAlso CInt(r("Quantita")) = e.Qty AndAlso CDec(r("QtaMisura")) = e.Misura AndAlso
                   Math.Round(CDec(r("Imponibile")), 2) = Math.Round(e.Amount, 2), $"row of article {e.Art}")
@@ -51,7 +56,10 @@ Public Class OrderFormTests
         Check(Math.Round(CDec(head("Imponibile")), 2) = Math.Round(expected.Sum(Function(e) e.Amount), 2) AndAlso
               Math.Round(CDec(head("Imposta")), 2) = Math.Round(tax, 2), "header totals")
 
+        Dim tmp = IO.Path.Combine(Site.Root, "src", "Tmp", $"Ordine_{b.Form()(b.Field("hfIDOrdineTMP"))}.xml")
+        Check(IO.File.Exists(tmp), "the order's temporary data")
         Toolbar(b, "Confirm")
+        Check(Not IO.File.Exists(tmp), "Close drops the temporary data")
         Check(b.Url.AbsolutePath.EndsWith("/Protected/OrdiniClienti.aspx"), "back to the list after Confirm")
         Check(CInt(Db.Scalar("SELECT t.CodStato FROM DocVendTestate t WHERE t.IDDocVendTestata = @p0", id)) = 2, "order confirmed")
         b.Get($"Protected/OrdineCliente.aspx?ID={id}")
