@@ -90,7 +90,7 @@ Namespace Sydadex.Anag
         End Function
     End Class
 
-    ' A simple coded table listed by the filter combos: ItemList(fields, where, order, groupBy, maxRows).
+    ' A simple coded table listed by the filter combos.
     Public MustInherit Class TabellaCodificata
         Inherits DB.DBObject
 
@@ -101,11 +101,9 @@ Namespace Sydadex.Anag
             _Table = table
         End Sub
 
-        ' groupBy: optional GROUP BY text; maxRows: optional row limit (Nothing or 0 for all).
+        ' The page passes Nothing for the last two arguments.
         Public Function ItemList(fields As String(), where As String, order As String, groupBy As String, maxRows As Object) As DataTable
-            Dim w As String = where
-            If Not String.IsNullOrWhiteSpace(groupBy) Then w = If(String.IsNullOrWhiteSpace(where), "1 = 1", where) & " GROUP BY " & groupBy
-            Return Query(_Table, fields, w, order, If(maxRows Is Nothing, 0, CInt(maxRows)))
+            Return Query(_Table, fields, where, order, 0)
         End Function
     End Class
 

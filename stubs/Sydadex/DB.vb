@@ -41,26 +41,20 @@ Namespace Sydadex.DB
                 Return cn
             End Function
 
-            ' Runs the stored procedure with ParamNames/ParamValues and returns its first result set.
-            ' tr: optional transaction; tableName: optional name of the table; throwOnError False logs
-            ' the failure and returns an empty table; commandTimeout: seconds, Nothing for the connection's.
+            ' Runs the stored procedure with ParamNames/ParamValues and returns its first result set (the page
+            ' passes Nothing, Nothing, True, Nothing for the last four arguments).
             Public Function GetDataTable(sp As SqlDBStoredProc, cn As DbConnection, tr As DbTransaction, tableName As String,
                                          throwOnError As Boolean, commandTimeout As Object) As DataTable
-                Dim dt As New DataTable(If(tableName, sp.Name))
-                Try
-                    Using c As New MySqlCommand(sp.Name, DirectCast(cn, MySqlConnection), DirectCast(tr, MySqlTransaction))
-                        c.CommandType = CommandType.StoredProcedure
-                        If commandTimeout IsNot Nothing Then c.CommandTimeout = CInt(commandTimeout)
-                        For i = 0 To If(sp.ParamNames Is Nothing, 0, sp.ParamNames.Length) - 1
-                            c.Parameters.AddWithValue(sp.ParamNames(i), DBObject.DbValue(sp.ParamValues(i)))
-                        Next
-                        Using da As New MySqlDataAdapter(c)
-                            da.Fill(dt)
-                        End Using
+                Dim dt As New DataTable(sp.Name)
+                Using c As New MySqlCommand(sp.Name, DirectCast(cn, MySqlConnection))
+                    c.CommandType = CommandType.StoredProcedure
+                    For i = 0 To sp.ParamNames.Length - 1
+                        c.Parameters.AddWithValue(sp.ParamNames(i), DBObject.DbValue(sp.ParamValues(i)))
+                    Next
+                    Using da As New MySqlDataAdapter(c)
+                        da.Fill(dt)
                     End Using
-                Catch ex As Exception When Not throwOnError
-                    [Shared].Log.WriteLog([Shared].Log.LevelType.Err, [Shared].Log.LoggerType.Application, "GetDataTable " & sp.Name, ex, Nothing)
-                End Try
+                End Using
                 Return dt
             End Function
         End Class

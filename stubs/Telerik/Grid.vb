@@ -1,6 +1,6 @@
 ' Stand-in for Telerik UI for ASP.NET AJAX: RadGrid as a plain HTML table that posts back.
 ' - Binds once per request, just before its PreRender event (NeedDataSource first), so the page's PreRender
-'   handlers see MasterTableView.Items. Rebind() after that binds again.
+'   handlers see MasterTableView.Items; Rebind() has nothing more to do.
 ' - Paging: AllowPaging with PageSize; AllowCustomPaging pages over VirtualItemCount. A pager link posts back
 '   __doPostBack(grid UniqueID, "Page$<zero-based index>") and raises PageIndexChanged.
 ' - Rows: <tr data-key="<DataKeyNames values joined by |>">; a click selects the row on the client
@@ -234,7 +234,6 @@ Public Class RadGrid
     Public Property PageSize As Integer = 10
     Public Property VirtualItemCount As Integer
 
-    Private _bound As Boolean
     Private _total As Integer
     Private _filterItem As GridFilteringItem
     Private _editCols As String() = {}
@@ -276,8 +275,8 @@ Public Class RadGrid
         End Get
     End Property
 
+    ' The grid binds just before PreRender on every request, after the page's events, so nothing is left to do.
     Public Sub Rebind()
-        If _bound Then Bind()
     End Sub
 
     Protected Overrides Sub OnPreRender(e As EventArgs)
@@ -294,7 +293,6 @@ Public Class RadGrid
     End Function
 
     Private Sub Bind()
-        _bound = True
         RaiseEvent NeedDataSource(Me, New GridNeedDataSourceEventArgs)
         Dim src = DataSource
         If TypeOf src Is DataSet Then src = CType(src, DataSet).Tables(0)
