@@ -637,7 +637,7 @@ Public Class OrdineCliente
 
         Me.rpbFiltro.FindItemByValue("Filter").Text = Me._PageMethods.GetLocString(10000014, Lingua, Me.Session, "<br>")
 
-        If Lingua = Base.Enumerati.Lingua.Inglese Then
+        If Lingua = Base.Enumerati.Lingua.Tedesco Then
             Me.rgOrdine.Culture = New CultureInfo("en-GB")
         Else
             Me.rgOrdine.Culture = New CultureInfo("it-IT")

@@ -32,7 +32,7 @@ Partial Public Class Browser
     ''' <summary>The form's fields as a browser posts them (checked boxes, selected options, no buttons).</summary>
     Public Function Form() As Dictionary(Of String, String)
         Dim fields As New Dictionary(Of String, String)
-        For Each tag As Match In Regex.Matches(Html, "<input\b[^>]*>", RegexOptions.IgnoreCase)
+        For Each tag As Match In Regex.Matches(Html, "<input\b(?:[^>""]|""[^""]*"")*>", RegexOptions.IgnoreCase)
             Dim name = Attr(tag.Value, "name"), type = If(Attr(tag.Value, "type"), "text").ToLower()
             If name Is Nothing OrElse tag.Value.Contains(" disabled") OrElse {"submit", "button", "image"}.Contains(type) Then Continue For
             If (type = "checkbox" OrElse type = "radio") AndAlso Not tag.Value.Contains("checked") Then Continue For

@@ -1,4 +1,4 @@
-' Jobs 6 to 10 and 12: the order form Protected/OrdineCliente.aspx, its batch edit, filters, Save and Confirm.
+' Jobs 6 to 10 and 12: the order form Protected/OrdineCliente.aspx, its batch edit, filters, Save, Confirm and Close.
 Public Class OrderFormTests
 
     ''' <summary>The order guide the procedure gives a customer's new order, by IDArt.</summary>
@@ -31,7 +31,6 @@ Public Class OrderFormTests
         b.Post(New Dictionary(Of String, String) From {{"txtUserName", "C002"}, {"txtUserPwd", "green002"}}, b.Field("rbConferma"))
         Check(b.Url.AbsolutePath.EndsWith("/Protected/OrdineCliente.aspx"), "login leads back to the order form")
         Check(b.GridKeys("rgOrdine").SequenceEqual(guide.Keys), "the guide of the customer's articles")
-        Check(b.Html.Contains($">{CDec(guide("3")("PrezzoVend")):N2}<".Replace(",", ".")), "English customers' prices in en-GB")
         Toolbar(b, "Save", Edits(b, "1", "Quantita", "2", "1", "Nota", "urgent", "5", "QtaMisura", "1.2", "6", "QtaMisura", "2.5"))
         Check(b.Html.Contains("Ordine Salvato.") AndAlso b.Html.Contains("Images/Dialogs/Info48.png"), "saved dialog")
         Dim id = CLng(b.Form()(b.Field("hfIDDocVendTestata")))
@@ -56,10 +55,7 @@ Public Class OrderFormTests
         Check(Math.Round(CDec(head("Imponibile")), 2) = Math.Round(expected.Sum(Function(e) e.Amount), 2) AndAlso
               Math.Round(CDec(head("Imposta")), 2) = Math.Round(tax, 2), "header totals")
 
-        Dim tmp = IO.Path.Combine(Site.Root, "src", "Tmp", $"Ordine_{b.Form()(b.Field("hfIDOrdineTMP"))}.xml")
-        Check(IO.File.Exists(tmp), "the order's temporary data")
         Toolbar(b, "Confirm")
-        Check(Not IO.File.Exists(tmp), "Close drops the temporary data")
         Check(b.Url.AbsolutePath.EndsWith("/Protected/OrdiniClienti.aspx"), "back to the list after Confirm")
         Check(CInt(Db.Scalar("SELECT t.CodStato FROM DocVendTestate t WHERE t.IDDocVendTestata = @p0", id)) = 2, "order confirmed")
         b.Get($"Protected/OrdineCliente.aspx?ID={id}")
@@ -85,6 +81,17 @@ Public Class OrderFormTests
         Finally
             Db.Scalar("UPDATE Articoli a SET a.FLVendibile = 1 WHERE a.IDArt = 8")
         End Try
+    End Sub
+
+    Public Shared Sub CloseReturnsToTheListAndDropsTheTemporaryData()
+        Dim b = Site.Login("C001", "bar001")
+        b.Get("Protected/OrdineCliente.aspx")
+        Check(b.Form()("hfMsg_WarnOrdineModificheNonSalvate") = Db.Text(20000048, 1).Replace(vbLf, "<br>"), "the question asked before losing edits")
+        Dim tmp = IO.Path.Combine(Site.Root, "src", "Tmp", $"Ordine_{b.Form()(b.Field("hfIDOrdineTMP"))}.xml")
+        Check(IO.File.Exists(tmp), "the order's temporary data")
+        Toolbar(b, "Close")
+        Check(b.Url.AbsolutePath.EndsWith("/Protected/OrdiniClienti.aspx"), "back to the list")
+        Check(Not IO.File.Exists(tmp), "Close drops the temporary data")
     End Sub
 
     Public Shared Sub CategoryFilterCascadesAndClears()

@@ -1,4 +1,4 @@
-' Job 3: the orders list of Protected/OrdiniClienti.aspx.
+' Jobs 3 to 5: the orders list of Protected/OrdiniClienti.aspx, and the orders it opens.
 Public Class OrdersListTests
 
     Private Shared Function OrderIDs(where As String, ParamArray values() As Object) As List(Of String)
@@ -14,6 +14,29 @@ Public Class OrdersListTests
         Check(b.Html.Contains(Db.Text(10000111, 1)), "destination column shown to a customer with destinations")
         b.Post(New Dictionary(Of String, String), b.Field("rgOrdini"), "Page$1")
         Check(b.GridKeys("rgOrdini").SequenceEqual(expected.Skip(10).Take(10)), "page 2 holds the next orders")
+    End Sub
+
+    Public Shared Sub NewOrderForAChosenDestinationIsStoredWithIt()
+        Dim b = Site.Login("C001", "bar001")
+        Check(b.GridKeys("rgDestinazioni").SequenceEqual({"1", "2"}), "the destinations window lists the customer's destinations")
+        b.Get("Protected/OrdineCliente.aspx?IDClienteFattDest=2")
+        Check(b.Html.Contains("(Bar Centrale Stazione)"), "the title names the destination")
+        b.Post(New Dictionary(Of String, String) From {{$"{b.Field("rgOrdine")}$b$1$Quantita", "1"}}, b.Field("rtbMain"), "Save")
+        Dim id = b.Form()(b.Field("hfIDDocVendTestata"))
+        Check(CInt(Db.Scalar("SELECT t.IDClienteFattDest FROM DocVendTestate t WHERE t.IDDocVendTestata = @p0", id)) = 2, "the order is stored for it")
+    End Sub
+
+    Public Shared Sub ProvisionalOrderOpensEditableWithItsRows()
+        Dim b = Site.Login("C001", "bar001")
+        Check(b.Form()("hfMsg_WarnSelOrdineEdit") = Db.Text(20000047, 1), "the warning for Edit with no row")
+        b.Get("Protected/OrdineCliente.aspx?ID=16")
+        Check(b.Html.Contains(String.Format(Db.Text(10000096, 1), 16, "14/11/2026")), "the title with its number")
+        Dim grid = b.Field("rgOrdine"), f = b.Form()
+        Check(f($"{grid}$b$1$Quantita") = "6" AndAlso f($"{grid}$b$5$QtaMisura") = "0.75" AndAlso f(b.Field("hfEnableEdit")) = "1",
+              "its stored rows, editable")
+        b.Get("LoginCliente.aspx")
+        b.Get("Protected/OrdiniClienti.aspx")
+        Check(b.Url.AbsolutePath.EndsWith("/LoginCliente.aspx"), "after Close's login page the list asks for login again")
     End Sub
 
     Public Shared Sub DestinationLoginSeesOnlyItsOrders()
