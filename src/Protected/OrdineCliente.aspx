@@ -1,4 +1,4 @@
-<%@ Page Title="" MasterPageFile="~/Site.Master" AutoEventWireup="false" ValidateRequest="false" CodeBehind="OrdineCliente.aspx.vb" Inherits="LorveTo.OrdineCliente" %>
+<%@ Page Title="" MasterPageFile="~/Site.Master" AutoEventWireup="false" CodeBehind="OrdineCliente.aspx.vb" Inherits="LorveTo.OrdineCliente" %>
 <%-- Order form. Save, Confirm, Print and Close post back to rtbMain_ButtonClick; Close first asks in rwDlgQuestion
      when the grid has unsaved edits. The filter panel's values go into the grid's hidden filter row before every
      submit; Enter in a filter box, or a change of a list or of the check box, posts back. --%>

@@ -1,4 +1,4 @@
-<%@ Page Title="" MasterPageFile="~/Site.Master" AutoEventWireup="false" ValidateRequest="false" CodeBehind="OrdiniClienti.aspx.vb" Inherits="LorveTo.OrdiniClienti" %>
+<%@ Page Title="" MasterPageFile="~/Site.Master" AutoEventWireup="false" CodeBehind="OrdiniClienti.aspx.vb" Inherits="LorveTo.OrdiniClienti" %>
 <%-- Orders list. The toolbar is handled here on the client (nothing posts back): New, Edit (selected row), Close.
      Paging posts back to the grid (OrdiniClienti.aspx.vb loads one page per request). --%>
 <asp:Content ID="Content1" ContentPlaceHolderID="ContentPlaceHolder1" runat="server">

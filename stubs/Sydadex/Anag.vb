@@ -9,7 +9,7 @@ Namespace Sydadex.Anag
         Public Structure ClienteFatt
             Implements DB.IRecord
             Public ID As Integer
-            Public Codice, RagioneSociale, Cognome, PartitaIVA, CodiceFiscale, Indirizzo, CAP, Citta, Provincia As String
+            Public RagioneSociale, Cognome, PartitaIVA, CodiceFiscale, Indirizzo, CAP, Citta, Provincia As String
             Public IDNazione As Integer
             Public IndirizzoEMail, Telefono As String
             Public FatturaPA_CodTipo As Short
@@ -25,7 +25,7 @@ Namespace Sydadex.Anag
                 ID = -1 : IDNazione = 0 : FatturaPA_CodTipo = 0 : FatturaPA_IDNazione = 0
                 IDPrioritaOrdini = 0 : IDAssortimentoArt = 0 : IDClusterPrezzi = 0 : CodPrezzo = 0
                 PortaleB2B_FLEnable = False : PortaleB2B_CodLingua = Base.Enumerati.Lingua.Italiano
-                Codice = "" : RagioneSociale = "" : Cognome = "" : PartitaIVA = "" : CodiceFiscale = "" : Indirizzo = ""
+                RagioneSociale = "" : Cognome = "" : PartitaIVA = "" : CodiceFiscale = "" : Indirizzo = ""
                 CAP = "" : Citta = "" : Provincia = "" : IndirizzoEMail = "" : Telefono = "" : FatturaPA_Codice = ""
                 FatturaPA_EsigibilitaIVA = "" : FatturaPA_IndirizzoPEC = "" : ScontoPerc = "" : PortaleB2B_Password = ""
             End Sub
@@ -51,7 +51,6 @@ Namespace Sydadex.Anag
         Public Class ColName
             Public Const IDClienteFattDest As String = "IDClienteFattDest"
             Public Const IDClienteFatt As String = "IDClienteFatt"
-            Public Const Codice As String = "Codice"
             Public Const Descrizione As String = "Descrizione"
             Public Const IndirizzoCompleto As String = "IndirizzoCompleto"
         End Class
@@ -59,12 +58,12 @@ Namespace Sydadex.Anag
         <Serializable>
         Public Structure ClienteFattDestinazione
             Implements DB.IRecord
-            Public ID, IDClienteFatt As Integer
-            Public Codice, Descrizione, Indirizzo, CAP, Citta, SiglaProv, PortaleB2B_Password As String
+            Public ID As Integer
+            Public Descrizione, Indirizzo, CAP, Citta, SiglaProv, PortaleB2B_Password As String
 
             Public Sub SetDefault() Implements DB.IRecord.SetDefault
-                ID = -1 : IDClienteFatt = 0
-                Codice = "" : Descrizione = "" : Indirizzo = "" : CAP = "" : Citta = "" : SiglaProv = "" : PortaleB2B_Password = ""
+                ID = -1
+                Descrizione = "" : Indirizzo = "" : CAP = "" : Citta = "" : SiglaProv = "" : PortaleB2B_Password = ""
             End Sub
         End Structure
 
@@ -86,7 +85,7 @@ Namespace Sydadex.Anag
         End Function
 
         Public Function ItemList(fields As String(), where As String, order As String) As DataTable
-            Return Query(Source, fields, where, order, 0)
+            Return Query(Source, fields, where, order)
         End Function
     End Class
 
@@ -103,7 +102,7 @@ Namespace Sydadex.Anag
 
         ' The page passes Nothing for the last two arguments.
         Public Function ItemList(fields As String(), where As String, order As String, groupBy As String, maxRows As Object) As DataTable
-            Return Query(_Table, fields, where, order, 0)
+            Return Query(_Table, fields, where, order)
         End Function
     End Class
 

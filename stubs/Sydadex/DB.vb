@@ -113,12 +113,11 @@ Namespace Sydadex.DB
             Return Run(sql, args, Function(c) c.ExecuteScalar())
         End Function
 
-        ' SELECT fields FROM source [WHERE where] [ORDER BY order] [LIMIT maxRows]: where and order are the caller's own SQL.
-        Protected Function Query(source As String, fields As String(), where As String, order As String, maxRows As Integer, ParamArray args As Object()) As DataTable
+        ' SELECT fields FROM source [WHERE where] [ORDER BY order]: where and order are the caller's own SQL.
+        Protected Function Query(source As String, fields As String(), where As String, order As String, ParamArray args As Object()) As DataTable
             Dim sql As String = "SELECT " & If(fields Is Nothing OrElse fields.Length = 0, "*", String.Join(", ", fields)) & " FROM " & source
             If Not String.IsNullOrWhiteSpace(where) Then sql &= " WHERE " & where
             If Not String.IsNullOrWhiteSpace(order) Then sql &= " ORDER BY " & order
-            If maxRows > 0 Then sql &= " LIMIT " & maxRows
             Return Fill(sql, args)
         End Function
 
@@ -172,7 +171,7 @@ Namespace Sydadex.DB
 
         Protected Function GetRecord(source As String, id As Long, ParamArray args As Object()) As T
             Dim a As New List(Of Object)(args) From {id}
-            Dim dt As DataTable = Query(source, Nothing, Key & " = @p" & args.Length, Nothing, 1, a.ToArray())
+            Dim dt As DataTable = Query(source, Nothing, Key & " = @p" & args.Length, Nothing, a.ToArray())
             Return ToRecord(If(dt.Rows.Count > 0, dt.Rows(0), Nothing))
         End Function
 

@@ -7,19 +7,11 @@ Namespace Sydadex.Doc
 
         Public Class ColName
             Public Const IDDocVendTestata As String = "IDDocVendTestata"
-            Public Const IDPV As String = "IDPV"
             Public Const IDClienteFatt As String = "IDClienteFatt"
             Public Const IDClienteFattDest As String = "IDClienteFattDest"
             Public Const CodTipo As String = "CodTipo"
-            Public Const CodStato As String = "CodStato"
             Public Const Numero As String = "Numero"
             Public Const Data As String = "Data"
-            Public Const DataCons As String = "DataCons"
-            Public Const Imponibile As String = "Imponibile"
-            Public Const Imposta As String = "Imposta"
-            Public Const Totale As String = "Totale"
-            Public Const DescrStato As String = "DescrStato"
-            Public Const ClienteDest_Descrizione As String = "ClienteDest_Descrizione"
         End Class
 
         <Serializable>
@@ -94,7 +86,7 @@ Namespace Sydadex.Doc
 
         ' Every column of the headers plus Totale, ClienteDest_Descrizione (empty for none) and DescrStato.
         Public Function ItemList(fields As String(), where As String, order As String, lingua As Base.Enumerati.Lingua) As DataTable
-            Return Query(Source, fields, where, order, 0, lingua)
+            Return Query(Source, fields, where, order, lingua)
         End Function
 
         Public Function GetItem(id As Long, lingua As Base.Enumerati.Lingua) As DocVendTestata

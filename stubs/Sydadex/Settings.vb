@@ -30,8 +30,8 @@ Namespace Sydadex.Settings
             Return If(v Is Nothing OrElse IsDBNull(v), Nothing, v.ToString())
         End Function
 
-        Public Function GetValString(tipo As TipoConf, codice As Integer, Optional defaultValue As String = "") As String
-            Return If(GetVal(tipo, codice), defaultValue)
+        Public Function GetValString(tipo As TipoConf, codice As Integer) As String
+            Return If(GetVal(tipo, codice), "")
         End Function
 
         ' "1"/"true" are true, "0"/"false" false.
@@ -44,14 +44,14 @@ Namespace Sydadex.Settings
             Return If(Integer.TryParse(v.Trim(), n), n <> 0, defaultValue)
         End Function
 
-        Public Function GetValInt32(tipo As TipoConf, codice As Integer, Optional defaultValue As Integer = 0) As Integer
+        Public Function GetValInt32(tipo As TipoConf, codice As Integer) As Integer
             Dim n As Integer
-            Return If(Integer.TryParse(GetVal(tipo, codice), n), n, defaultValue)
+            Return If(Integer.TryParse(GetVal(tipo, codice), n), n, 0)
         End Function
 
         ' The site keeps this value as a String, so it is returned as the stored text.
-        Public Function GetValBinary(tipo As TipoConf, codice As Integer, Optional defaultValue As String = "") As String
-            Return If(GetVal(tipo, codice), defaultValue)
+        Public Function GetValBinary(tipo As TipoConf, codice As Integer) As String
+            Return If(GetVal(tipo, codice), "")
         End Function
     End Class
 

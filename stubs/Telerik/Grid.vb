@@ -1,13 +1,14 @@
 ' Stand-in for Telerik UI for ASP.NET AJAX: RadGrid as a plain HTML table that posts back.
 ' - Binds once per request, just before its PreRender event (NeedDataSource first), so the page's PreRender
 '   handlers see MasterTableView.Items; Rebind() has nothing more to do.
-' - Paging: AllowPaging with PageSize; AllowCustomPaging pages over VirtualItemCount. A pager link posts back
-'   __doPostBack(grid UniqueID, "Page$<zero-based index>") and raises PageIndexChanged.
-' - Rows: <tr data-key="<DataKeyNames values joined by |>">; a click selects the row on the client
+' - Paging: AllowPaging with AllowCustomPaging: the page binds one page of rows, and the pager spans
+'   VirtualItemCount with PageSize. A pager link posts back __doPostBack(grid UniqueID, "Page$<zero-based index>")
+'   and raises PageIndexChanged.
+' - Rows: <tr data-key="<the DataKeyNames value>">; a click selects the row on the client
 '   ($find(grid).selectedKey()).
 ' - Filter row (AllowFilteringByColumn): inputs "<UniqueID>$fv$<column>" (value) and "<UniqueID>$ff$<column>"
-'   (GridKnownFunction name) set the columns' CurrentFilterValue/Function on postback; the bound DataTable or
-'   DataView is filtered by them and by FilterExpression (DataView RowFilter syntax).
+'   (GridKnownFunction name) set the columns' CurrentFilterValue/Function on postback; the bound DataTable is
+'   filtered by them and by FilterExpression (DataView RowFilter syntax).
 ' - EditMode Batch: columns not ReadOnly render inputs "<UniqueID>$b$<row key>$<column>" (type number for
 '   GridNumericColumn). On the next postback every row whose posted values differ from those rendered (kept
 '   in ViewState) comes to BatchEditCommand, raised among the post-data changed events, before postback events.
@@ -144,7 +145,6 @@ Public Class GridDataItem
     Private ReadOnly _cells As New Dictionary(Of String, TableCell)(StringComparer.OrdinalIgnoreCase)
     Friend Key As String
     Friend ReadOnly Values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
-    Public Property DataItem As Object
     Public Property ItemIndex As Integer
 
     Default Public ReadOnly Property Item(uniqueName As String) As TableCell
@@ -234,7 +234,6 @@ Public Class RadGrid
     Public Property PageSize As Integer = 10
     Public Property VirtualItemCount As Integer
 
-    Private _total As Integer
     Private _filterItem As GridFilteringItem
     Private _editCols As String() = {}
     Private _orig As New ArrayList  ' String() per rendered row: key, then the editable columns' values
@@ -285,29 +284,15 @@ Public Class RadGrid
         MyBase.OnPreRender(e)
     End Sub
 
-    Private Shared Function GetValue(o As Object, field As String) As Object
-        If field = "" Then Return Nothing
-        Dim r = TryCast(o, DataRowView)
-        If r IsNot Nothing Then Return If(r.Row.Table.Columns.Contains(field), r(field), Nothing)
-        Return DataBinder.GetPropertyValue(o, field)
+    Private Shared Function GetValue(r As DataRowView, field As String) As Object
+        Return If(field <> "" AndAlso r.Row.Table.Columns.Contains(field), r(field), Nothing)
     End Function
 
     Private Sub Bind()
         RaiseEvent NeedDataSource(Me, New GridNeedDataSourceEventArgs)
-        Dim src = DataSource
-        If TypeOf src Is DataSet Then src = CType(src, DataSet).Tables(0)
-        If TypeOf src Is DataTable Then src = CType(src, DataTable).DefaultView
-        Dim dv = TryCast(src, DataView)
-        If dv IsNot Nothing Then
-            src = New DataView(dv.Table, Join(dv.RowFilter, BuildFilter(dv.Table)), dv.Sort, DataViewRowState.CurrentRows)
-        End If
-        Dim rows As New List(Of Object)
-        If src IsNot Nothing Then rows.AddRange(CType(src, IEnumerable).Cast(Of Object)())
-        _total = If(AllowCustomPaging, VirtualItemCount, rows.Count)
-        If AllowPaging AndAlso Not AllowCustomPaging Then
-            CurrentPageIndex = Math.Max(0, Math.Min(CurrentPageIndex, (rows.Count - 1) \ PageSize))
-            rows = rows.Skip(CurrentPageIndex * PageSize).Take(PageSize).ToList()
-        End If
+        Dim t = TryCast(DataSource, DataTable)
+        Dim rows As New List(Of DataRowView)
+        If t IsNot Nothing Then rows.AddRange(New DataView(t, BuildFilter(t), "", DataViewRowState.CurrentRows).Cast(Of DataRowView)())
 
         _filterItem = Nothing
         If AllowFilteringByColumn Then
@@ -319,8 +304,7 @@ Public Class RadGrid
         MasterTableView.Items.Clear()
         For i = 0 To rows.Count - 1
             Dim o = rows(i)
-            Dim it As New GridDataItem With {.DataItem = o, .ItemIndex = i,
-                .Key = String.Join("|", MasterTableView.DataKeyNames.Select(Function(k) Convert.ToString(GetValue(o, k), CultureInfo.InvariantCulture)))}
+            Dim it As New GridDataItem With {.ItemIndex = i, .Key = Convert.ToString(GetValue(o, MasterTableView.DataKeyNames(0)), CultureInfo.InvariantCulture)}
             For Each c In Columns
                 Dim v = GetValue(o, c.Field)
                 it.Values(c.UniqueName) = v
@@ -331,12 +315,6 @@ Public Class RadGrid
             RaiseEvent ItemCreated(Me, New GridItemEventArgs(it))
         Next
     End Sub
-
-    Private Shared Function Join(a As String, b As String) As String
-        If a = "" Then Return b
-        If b = "" Then Return a
-        Return "(" & a & ") AND (" & b & ")"
-    End Function
 
     Private Shared Function EditText(v As Object) As String
         If v Is Nothing OrElse IsDBNull(v) Then Return ""
@@ -356,23 +334,11 @@ Public Class RadGrid
             If c.CurrentFilterFunction = GridKnownFunction.Contains Then
                 parts.Add(s & " LIKE '*" & lk & "*'")
             Else
-                Dim lit = TypedLiteral(t.Columns(c.Field).DataType, v)
-                parts.Add(If(lit Is Nothing, s & " = '" & v.Replace("'", "''") & "'", n & " = " & lit))
+                Dim b As Boolean
+                parts.Add(If(t.Columns(c.Field).DataType Is GetType(Boolean) AndAlso Boolean.TryParse(v, b), n & " = " & b.ToString(), s & " = '" & v.Replace("'", "''") & "'"))
             End If
         Next
         Return String.Join(" AND ", parts)
-    End Function
-
-    ' The value as a literal of a Boolean, date or number column; Nothing when it does not fit (then the
-    ' column's text is compared).
-    Private Function TypedLiteral(type As Type, v As String) As String
-        Dim b As Boolean, d As Decimal, dt As Date
-        Dim isNum = Decimal.TryParse(v, NumberStyles.Float, CultureInfo.InvariantCulture, d)
-        If Boolean.TryParse(v, b) Then d = If(b, 1D, 0D) : isNum = True
-        If type Is GetType(Boolean) Then Return If(isNum, If(d <> 0, "True", "False"), Nothing)
-        If type Is GetType(Date) Then Return If(Date.TryParse(v, Culture, DateTimeStyles.None, dt), "#" & dt.ToString("MM/dd/yyyy HH:mm:ss", CultureInfo.InvariantCulture) & "#", Nothing)
-        If type.IsPrimitive OrElse type Is GetType(Decimal) Then Return If(isNum, d.ToString(CultureInfo.InvariantCulture), Nothing)
-        Return Nothing
     End Function
 
     Protected Overrides Function SaveViewState() As Object
@@ -410,13 +376,10 @@ Public Class RadGrid
                 If Not Equals(cmd.NewValues(name), c.Parse(r(j + 1))) Then changed = True
             Next
             If Not changed Then Continue For
-            Dim keys = r(0).Split("|"c)
-            For k = 0 To Math.Min(keys.Length, MasterTableView.DataKeyNames.Length) - 1
-                Dim kn = MasterTableView.DataKeyNames(k)
-                cmd.Item.SetCell(kn, keys(k))
-                For Each c In Columns.Where(Function(x) String.Equals(x.Field, kn, StringComparison.OrdinalIgnoreCase))
-                    cmd.Item.SetCell(c.UniqueName, keys(k))
-                Next
+            Dim kn = MasterTableView.DataKeyNames(0)
+            cmd.Item.SetCell(kn, r(0))
+            For Each c In Columns.Where(Function(x) String.Equals(x.Field, kn, StringComparison.OrdinalIgnoreCase))
+                cmd.Item.SetCell(c.UniqueName, r(0))
             Next
             _commands.Add(cmd)
         Next
@@ -479,7 +442,7 @@ Public Class RadGrid
         Next
         If MasterTableView.Items.Count = 0 Then w.Write("<tr><td colspan=""{0}"">&nbsp;</td></tr>", Math.Max(1, cols.Count))
         w.Write("</tbody></table>")
-        Dim pages = If(PageSize > 0, CInt(Math.Ceiling(_total / PageSize)), 1)
+        Dim pages = If(PageSize > 0, CInt(Math.Ceiling(VirtualItemCount / PageSize)), 1)
         If AllowPaging AndAlso pages > 1 Then
             Dim cur = Math.Min(CurrentPageIndex, pages - 1), first = Math.Max(0, Math.Min(cur - 5, pages - 10))
             w.Write("<div class=""rgPager"">")
@@ -488,7 +451,7 @@ Public Class RadGrid
                 If i = cur Then w.Write("<b>{0}</b>", i + 1) Else PagerLink(w, i, (i + 1).ToString())
             Next
             If cur < pages - 1 Then PagerLink(w, cur + 1, "&rsaquo;") : PagerLink(w, pages - 1, "&raquo;")
-            w.Write(" <span>({0})</span></div>", _total)
+            w.Write(" <span>({0})</span></div>", VirtualItemCount)
         End If
         w.Write("</div>")
     End Sub

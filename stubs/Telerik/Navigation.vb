@@ -134,7 +134,6 @@ Public Class RadComboBox
 
     Public Property OnClientSelectedIndexChanged As String = ""
     Public Shadows Event SelectedIndexChanged(sender As Object, e As RadComboBoxSelectedIndexChangedEventArgs)
-    Private _old As ListItem
 
     Public Overrides Property SelectedValue As String
         Get
@@ -176,25 +175,16 @@ Public Class RadComboBox
     End Sub
 
     Private Function LoadPostData(key As String, values As Specialized.NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
-        _old = SelectedItem
+        Dim old = SelectedItem
         SelectedValue = values(key)
-        Return SelectedItem IsNot _old
+        Return SelectedItem IsNot old
     End Function
 
     Private Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-        RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs(Text, If(_old?.Text, ""), SelectedValue, If(_old?.Value, "")))
+        RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs)
     End Sub
 End Class
 
 Public Class RadComboBoxSelectedIndexChangedEventArgs
     Inherits EventArgs
-
-    Public ReadOnly Property Text As String
-    Public ReadOnly Property OldText As String
-    Public ReadOnly Property Value As String
-    Public ReadOnly Property OldValue As String
-
-    Public Sub New(text As String, oldText As String, value As String, oldValue As String)
-        Me.Text = text : Me.OldText = oldText : Me.Value = value : Me.OldValue = oldValue
-    End Sub
 End Class

@@ -19,8 +19,8 @@ var Rad = {
   },
   tbClick: function (b) {
     var tb = b.closest('[data-rad=toolbar]'), cancel = false, v = b.getAttribute('data-value');
-    var item = { get_value: function () { return v; }, get_text: function () { return b.textContent; } };
-    var args = { get_item: function () { return item; }, set_cancel: function (c) { cancel = c; }, get_cancel: function () { return cancel; } };
+    var item = { get_value: function () { return v; } };
+    var args = { get_item: function () { return item; }, set_cancel: function (c) { cancel = c; } };
     var fn = tb.getAttribute('data-clicking');
     if (fn) Rad.call(fn, tb, args);
     if (!cancel) __doPostBack(tb.getAttribute('data-uid'), v);
