@@ -5,14 +5,17 @@
 Public Class RadScriptManager
     Inherits Control
 
-    Friend Shared Function Resource(name As String) As String
+    ' Read once: the resources do not change while the site runs.
+    Private Shared ReadOnly Markup As String = "<style>" & Resource("Rad.css") & "</style><script>" & Resource("Rad.js") & "</script>"
+
+    Private Shared Function Resource(name As String) As String
         Using s = GetType(RadScriptManager).Assembly.GetManifestResourceStream(name), r As New IO.StreamReader(s)
             Return r.ReadToEnd()
         End Using
     End Function
 
     Protected Overrides Sub Render(w As HtmlTextWriter)
-        w.Write("<style>" & Resource("Rad.css") & "</style><script>" & Resource("Rad.js") & "</script>")
+        w.Write(Markup)
     End Sub
 End Class
 

@@ -366,10 +366,11 @@ Public Class RadGrid
             c.CurrentFilterFunction = If(c.CurrentFilterValue = "", GridKnownFunction.NoFilter, f)
         Next
         _commands.Clear()
+        Dim editCols = _editCols.Select(Function(n) MasterTableView.GetColumn(n)).ToArray()
         For Each r As String() In _orig
             Dim cmd As New GridBatchEditingCommand, changed = False
-            For j = 0 To _editCols.Length - 1
-                Dim c = MasterTableView.GetColumn(_editCols(j))
+            For j = 0 To editCols.Length - 1
+                Dim c = editCols(j)
                 Dim name = If(c.Field <> "", c.Field, c.UniqueName)
                 Dim posted = If(values(UniqueID & "$b$" & r(0) & "$" & c.UniqueName), r(j + 1))
                 cmd.NewValues(name) = c.Parse(posted)
