@@ -8,18 +8,6 @@ Public Class OrderFormTests
                         c("CodPrezzo"), c("ScontoPerc")).Rows.Cast(Of DataRow)().ToDictionary(Function(r) r("IDArt").ToString())
     End Function
 
-    Private Shared Function Edits(b As Browser, ParamArray cells() As String) As Dictionary(Of String, String)
-        Dim grid = b.Field("rgOrdine"), d As New Dictionary(Of String, String)
-        For i = 0 To cells.Length - 1 Step 3
-            d($"{grid}$b${cells(i)}${cells(i + 1)}") = cells(i + 2)
-        Next
-        Return d
-    End Function
-
-    Private Shared Function Toolbar(b As Browser, value As String, Optional changes As Dictionary(Of String, String) = Nothing) As String
-        Return b.Post(If(changes, New Dictionary(Of String, String)), b.Field("rtbMain"), value)
-    End Function
-
     Private Shared Function Shows(b As Browser, code As Integer, arg As String) As Boolean
         Return b.Html.Contains(String.Format(Db.Text(code, 1), arg))
     End Function

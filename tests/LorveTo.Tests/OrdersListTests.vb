@@ -21,7 +21,7 @@ Public Class OrdersListTests
         Check(b.GridKeys("rgDestinazioni").SequenceEqual({"1", "2"}), "the destinations window lists the customer's destinations")
         b.Get("Protected/OrdineCliente.aspx?IDClienteFattDest=2")
         Check(b.Html.Contains("(Bar Centrale Stazione)"), "the title names the destination")
-        b.Post(New Dictionary(Of String, String) From {{$"{b.Field("rgOrdine")}$b$1$Quantita", "1"}}, b.Field("rtbMain"), "Save")
+        Toolbar(b, "Save", Edits(b, "1", "Quantita", "1"))
         Dim id = b.Form()(b.Field("hfIDDocVendTestata"))
         Check(CInt(Db.Scalar("SELECT t.IDClienteFattDest FROM DocVendTestate t WHERE t.IDDocVendTestata = @p0", id)) = 2, "the order is stored for it")
     End Sub

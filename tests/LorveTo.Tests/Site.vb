@@ -1,4 +1,5 @@
-' The sample logins of stubs/Database/03_data.sql and the login step the other tests start from.
+' The sample logins of stubs/Database/03_data.sql, the login step the other tests start from, and the order form's
+' grid edits and toolbar.
 Public Module Site
 
     ''' <summary>The checkout the site runs from (scripts/test.sh sets LORVETO_ROOT).</summary>
@@ -10,6 +11,20 @@ Public Module Site
         b.Get("LoginCliente.aspx")
         b.Post(New Dictionary(Of String, String) From {{"txtUserName", user}, {"txtUserPwd", password}}, b.Field("rbConferma"))
         Return b
+    End Function
+
+    ''' <summary>Batch edits of the order form's grid: article ID, column, value, ...</summary>
+    Public Function Edits(b As Browser, ParamArray cells() As String) As Dictionary(Of String, String)
+        Dim grid = b.Field("rgOrdine"), d As New Dictionary(Of String, String)
+        For i = 0 To cells.Length - 1 Step 3
+            d($"{grid}$b${cells(i)}${cells(i + 1)}") = cells(i + 2)
+        Next
+        Return d
+    End Function
+
+    ''' <summary>Posts the order form's toolbar button of this value with the given changes.</summary>
+    Public Function Toolbar(b As Browser, value As String, Optional changes As Dictionary(Of String, String) = Nothing) As String
+        Return b.Post(If(changes, New Dictionary(Of String, String)), b.Field("rtbMain"), value)
     End Function
 
     Public Function Company() As String
