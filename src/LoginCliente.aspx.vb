@@ -85,8 +85,8 @@ Public Class LoginCliente
 
                                         _ClienteFattDestinazione = Dst.GetItem(_ClienteFattDestinazione.ID)
 
-                                        'Anche la destinazione esiste
-                                        If _ClienteFattDestinazione.PortaleB2B_Password.Equals(txtUserPwd.Text.Trim) Then
+                                        'Anche la destinazione esiste, ed e' del cliente indicato
+                                        If _ClienteFattDestinazione.IDClienteFatt = _ClienteFatt.ID AndAlso _ClienteFattDestinazione.PortaleB2B_Password.Equals(txtUserPwd.Text.Trim) Then
                                             'Puo' accedere
                                             Result = True
                                         Else

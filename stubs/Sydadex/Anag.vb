@@ -58,11 +58,11 @@ Namespace Sydadex.Anag
         <Serializable>
         Public Structure ClienteFattDestinazione
             Implements DB.IRecord
-            Public ID As Integer
+            Public ID, IDClienteFatt As Integer
             Public Descrizione, Indirizzo, CAP, Citta, SiglaProv, PortaleB2B_Password As String
 
             Public Sub SetDefault() Implements DB.IRecord.SetDefault
-                ID = -1
+                ID = -1 : IDClienteFatt = -1
                 Descrizione = "" : Indirizzo = "" : CAP = "" : Citta = "" : SiglaProv = "" : PortaleB2B_Password = ""
             End Sub
         End Structure

@@ -18,7 +18,7 @@ Public Class LoginTests
 
     Public Shared Sub WrongLoginsShowTheErrorDialog()
         For Each pair In {({"C001", ""}), ({"", "bar001"}), ({"C999", "bar001"}), ({"C003", "mario003"}), ({"C001", "wrong"}),
-                           ({"C001-D01", "bar001"}), ({"C001-D99", "duomo01"})}
+                           ({"C001-D01", "bar001"}), ({"C001-D99", "duomo01"}), ({"C002-D01", "duomo01"})}
             Dim b = Site.Login(pair(0), pair(1))
             Check(b.Url.AbsolutePath.EndsWith("/LoginCliente.aspx"), $"{pair(0)}/{pair(1)} stays on the login page")
             Check(b.Html.Contains(Db.Text(20000001, 1)) AndAlso b.Html.Contains("Images/Dialogs/Error48.png"), $"{pair(0)}/{pair(1)} shows error 20000001")
