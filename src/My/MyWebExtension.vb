@@ -10,15 +10,12 @@ Namespace My
     Module MyWebExtension
         ''' <summary>
         ''' The whole module compiles only when _MyType is not Empty. Each provider gives out
-        ''' instances per thread, so concurrent requests do not share one object.
+        ''' instances per thread, so concurrent requests do not share one object; Session, Request,
+        ''' Response and Server are those of the current request.
         ''' </summary>
         Private ReadOnly s_Computer As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Devices.Computer)
-        Private ReadOnly s_Application As New ThreadSafeObjectProvider(Of MyApplication)
+        Private ReadOnly s_Application As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.ApplicationServices.ApplicationBase)
         Private ReadOnly s_User As New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.ApplicationServices.WebUser)
-        Private ReadOnly s_HttpSessionState As New ThreadSafeObjectProvider(Of Global.System.Web.SessionState.HttpSessionState)
-        Private ReadOnly s_Request As New ThreadSafeObjectProvider(Of Global.System.Web.HttpRequest)
-        Private ReadOnly s_Response As New ThreadSafeObjectProvider(Of Global.System.Web.HttpResponse)
-        Private ReadOnly s_Server As New ThreadSafeObjectProvider(Of Global.System.Web.HttpServerUtility)
         ''' <summary>
         ''' Returns information about the host computer.
         ''' </summary>
@@ -34,7 +31,7 @@ Namespace My
         ''' Returns information about the current application.
         ''' </summary>
         <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
-        Friend ReadOnly Property Application() As MyApplication
+        Friend ReadOnly Property Application() As Global.Microsoft.VisualBasic.ApplicationServices.ApplicationBase
             Get
                 Return s_Application.GetInstance()
             End Get
@@ -54,7 +51,7 @@ Namespace My
         <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
         Friend ReadOnly Property Session() As Global.System.Web.SessionState.HttpSessionState
             Get
-                Return s_HttpSessionState.GetInstance()
+                Return Global.System.Web.HttpContext.Current.Session
             End Get
         End Property
         ''' <summary>
@@ -63,7 +60,7 @@ Namespace My
         <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
         Friend ReadOnly Property Request() As Global.System.Web.HttpRequest
             Get
-                Return s_Request.GetInstance()
+                Return Global.System.Web.HttpContext.Current.Request
             End Get
         End Property
         ''' <summary>
@@ -72,7 +69,7 @@ Namespace My
         <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
         Friend ReadOnly Property Response() As Global.System.Web.HttpResponse
             Get
-                Return s_Response.GetInstance()
+                Return Global.System.Web.HttpContext.Current.Response
             End Get
         End Property
         ''' <summary>
@@ -81,7 +78,7 @@ Namespace My
         <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
         Friend ReadOnly Property Server() As Global.System.Web.HttpServerUtility
             Get
-                Return s_Server.GetInstance()
+                Return Global.System.Web.HttpContext.Current.Server
             End Get
         End Property
     End Module
