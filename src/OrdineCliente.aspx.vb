@@ -33,11 +33,11 @@ Public Class OrdineCliente
 
 #Region "Public"
 
-    Public Property IDOrdineTMP As Long
+    Public Property IDOrdineTMP As Decimal
         Get
-            Return Long.Parse(hfIDOrdineTMP.Value)
+            Return Decimal.Parse(hfIDOrdineTMP.Value)
         End Get
-        Set(ByVal value As Long)
+        Set(ByVal value As Decimal)
             hfIDOrdineTMP.Value = value.ToString
         End Set
     End Property
@@ -158,21 +158,21 @@ Public Class OrdineCliente
         Get
             Dim ret As DataTable = Nothing
 
-            If Session("dtOrdine") Is Nothing Then
+            If Session($"dtOrdine_{IDOrdineTMP}") Is Nothing Then
                 Dim fn As String = Me.Server.MapPath(String.Format("~\Tmp\Ordine_{0}.xml", IDOrdineTMP).Replace("\"c, "/"c))
                 If System.IO.File.Exists(fn) Then
                     ret = New DataTable
                     ret.ReadXml(fn)
-                    Session("dtOrdine") = ret
+                    Session($"dtOrdine_{IDOrdineTMP}") = ret
                 End If
             Else
-                ret = DirectCast(Session("dtOrdine"), DataTable)
+                ret = DirectCast(Session($"dtOrdine_{IDOrdineTMP}"), DataTable)
             End If
 
             Return ret
         End Get
         Set(ByVal value As DataTable)
-            Session("dtOrdine") = value
+            Session($"dtOrdine_{IDOrdineTMP}") = value
             Dim fn As String = Me.Server.MapPath(String.Format("~\Tmp\Ordine_{0}.xml", IDOrdineTMP).Replace("\"c, "/"c))
             If System.IO.File.Exists(fn) Then
                 System.IO.File.Delete(fn)
@@ -307,17 +307,18 @@ Public Class OrdineCliente
         Dim RelReportFilePath As String = String.Format("~\RptFiles\RPT{0}.pdf", Sydadex.Shared.Stringhe.Base36Encode(Long.Parse(Now.ToString("yyMMddHHmmssfffff"))))
         Dim ReportFilePath As String = Server.MapPath(RelReportFilePath.Replace("\"c, "/"c))
 
-        Dim Report As New FastReport.Report
+        Using Report As New FastReport.Report
 
-        Report.Load(Server.MapPath(ReportFullFileName.Replace("\"c, "/"c)))
-        Report.Report.Dictionary.Connections(0).ConnectionString = My.Settings.DBParams.ConnString(200, 60)
-        For Each p As ReportParam In ReportParams
-            Report.Report.SetParameterValue(p.Name, p.Value)
-        Next
+            Report.Load(Server.MapPath(ReportFullFileName.Replace("\"c, "/"c)))
+            Report.Report.Dictionary.Connections(0).ConnectionString = My.Settings.DBParams.ConnString(200, 60)
+            For Each p As ReportParam In ReportParams
+                Report.Report.SetParameterValue(p.Name, p.Value)
+            Next
 
-        If Report.Prepare Then
-            Report.Export(New FastReport.Export.Pdf.PDFExport, ReportFilePath)
-        End If
+            If Report.Prepare Then
+                Report.Export(New FastReport.Export.Pdf.PDFExport, ReportFilePath)
+            End If
+        End Using
 
         Me.RadAjaxManager1.ResponseScripts.Add(String.Format("window.open('{0}');", Me.RadAjaxManager1.ResolveUrl(RelReportFilePath)))
     End Sub
@@ -593,7 +594,7 @@ Public Class OrdineCliente
             Case "Confirm"
                 Me.Confirm()
             Case "Print"
-                Me.Save(False)
+                If Me.rtbMain.Items.FindItemByValue("Save").Enabled Then Me.Save(False)
                 Me.ShowReport("Ordine")
             Case "Close"
                 Me.Close()
@@ -689,7 +690,7 @@ Public Class OrdineCliente
 
     Private Sub Page_Init(sender As Object, e As EventArgs) Handles Me.Init
         If Me.Session("IDClienteFatt") Is Nothing OrElse CInt(Me.Session("IDClienteFatt")).Equals(0) Then
-            Me.Response.Redirect($"~\LoginCliente.aspx?ReturnUrl=~%2fProtected%2fOrdineCliente.aspx?ID={Me.IDDocVendTestata}")
+            Me.Response.Redirect($"~\LoginCliente.aspx?ReturnUrl=~%2fProtected%2fOrdineCliente.aspx?ID={If(Me.Request.QueryString("ID"), "-1")}")
             Exit Sub
         End If
 
@@ -709,7 +710,7 @@ Public Class OrdineCliente
 
             Me.EnableOrdiniPezzi = Me._PageMethods.GetConfigurazioni(Me.Application).GetValBoolean(Sydadex.Settings.Configurazioni.TipoConf.PortaleB2B, 1, False)
 
-            Me.IDOrdineTMP = CLng(Me._IDClienteFatt * 1000000000000000) + Long.Parse(Now.ToString("yyMMddHHmmssfff"))
+            Me.IDOrdineTMP = CDec(Me._IDClienteFatt) * 1000000000000000D + Long.Parse(Now.ToString("yyMMddHHmmssfff"))
 
             Dim RagSoc As String = $"{Me._ClienteFatt.RagioneSociale}{If(String.IsNullOrEmpty(Me._ClienteFatt.Cognome), Space(1), String.Format(" {0} ", Me._ClienteFatt.Cognome))}"
             Dim EnableEdit As Boolean
@@ -725,6 +726,7 @@ Public Class OrdineCliente
 
                 Dim IDClienteFattDest As Integer = If(Me.Request.QueryString("IDClienteFattDest") Is Nothing, -1, CInt(Me.Request.QueryString("IDClienteFattDest")))
                 Dim rowCFD As Anag.ClienteFattDestinazioni.ClienteFattDestinazione = Me.GetClienteFattDest(IDClienteFattDest)
+                If rowCFD.ID <> -1 AndAlso rowCFD.IDClienteFatt <> Me._IDClienteFatt Then Me.Response.Redirect("OrdiniClienti.aspx")
                 DescrClienteFattDest = If(rowCFD.ID = -1, String.Empty, $" ({rowCFD.Descrizione}) ")
 
                 Me.rdpDataConsegna.FocusedDate = Now
@@ -734,6 +736,7 @@ Public Class OrdineCliente
             Else
                 Using dbt As New Doc.DocVendTestate(My.Settings.DBParams)
                     Dim item As Doc.DocVendTestate.DocVendTestata = dbt.GetItem(IDDocVendTestata, Lingua)
+                    If item.IDClienteFatt <> Me._IDClienteFatt Then Me.Response.Redirect("OrdiniClienti.aspx")
                     EnableEdit = (item.CodStato = Base.Enumerati.DocVendTestata_Stato.RegistrazioneProvvisoria)
                     Me.hfEnableEdit.Value = If(EnableEdit, "1", "0")
 

@@ -28,6 +28,8 @@ Friend Class TextItem
 End Class
 
 Public Class Report
+    Implements IDisposable
+
     Private doc As XmlDocument
 
     Public ReadOnly Property Dictionary As New Data.Dictionary
@@ -54,6 +56,15 @@ Public Class Report
         For Each p As XmlElement In doc.SelectNodes("/Report/Dictionary/Parameter")
             Dictionary.Parameters(p.GetAttribute("Name")) = DBNull.Value
         Next
+    End Sub
+
+    ' Drops the loaded report and the data its sources read.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each t In Dictionary.Connections.SelectMany(Function(c) c.Tables)
+            t.Table?.Dispose()
+        Next
+        Dictionary.Connections.Clear()
+        doc = Nothing
     End Sub
 
     Public Sub SetParameterValue(name As String, value As Object)

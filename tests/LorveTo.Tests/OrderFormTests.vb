@@ -72,7 +72,10 @@ Public Class OrderFormTests
     End Sub
 
     Public Shared Sub CloseReturnsToTheListAndDropsTheTemporaryData()
-        Dim b = Site.Login("C001", "bar001")
+        ' A customer whose ID has five digits, as an ERP with many customers gives.
+        Db.Scalar("INSERT IGNORE INTO ClientiFatt (IDClienteFatt, Codice, RagioneSociale, IDAssortimentoArt, IDClusterPrezzi, CodPrezzo, " &
+                  "PortaleB2B_FLEnable, PortaleB2B_Password, PortaleB2B_CodLingua) VALUES (10001, 'C10001', 'Bar Nuovo', 1, 1, 1, 1, 'nuovo10001', 1)")
+        Dim b = Site.Login("C10001", "nuovo10001")
         b.Get("Protected/OrdineCliente.aspx")
         Check(b.Form()("hfMsg_WarnOrdineModificheNonSalvate") = Db.Text(20000048, 1).Replace(vbLf, "<br>"), "the question asked before losing edits")
         Dim tmp = IO.Path.Combine(Site.Root, "src", "Tmp", $"Ordine_{b.Form()(b.Field("hfIDOrdineTMP"))}.xml")

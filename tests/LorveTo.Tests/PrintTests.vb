@@ -14,6 +14,13 @@ Public Class PrintTests
         Dim numero = Db.Scalar("SELECT t.Numero FROM DocVendTestate t WHERE t.IDDocVendTestata = @p0", id)
         Check(text.Contains($"Ordine n. {numero} ") AndAlso text.Contains("(ART003") AndAlso text.Contains("(ART009") AndAlso
               Not text.Contains("(ART001"), "the PDF holds the order's number and rows")
+
+        Dim rows = Function() Db.Table("SELECT r.IDDocVendRiga FROM DocVendRighe r WHERE r.IDDocVendTestata = 11").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString()).ToList()
+        Dim before = rows()
+        b.Get("Protected/OrdineCliente.aspx?ID=11")
+        Toolbar(b, "Print")
+        Check(Regex.IsMatch(b.Html, "window\.open\('[^']*\.pdf'\)") AndAlso CInt(Db.Scalar("SELECT t.CodStato FROM DocVendTestate t WHERE t.IDDocVendTestata = 11")) = 2 AndAlso
+              rows().SequenceEqual(before), "a confirmed order is printed as it is, not saved again")
     End Sub
 
 End Class
