@@ -16,7 +16,7 @@ Public Class OrderFormTests
         Dim guide = OrderFormTests.Guide(2)
         Dim b As New Browser("en-GB")
         b.Get("Protected/OrdineCliente.aspx")
-        b.Post(New Dictionary(Of String, String) From {{"txtUserName", "C002"}, {"txtUserPwd", "green002"}}, b.Field("rbConferma"))
+        SignIn(b, "C002", "green002")
         Check(b.Url.AbsolutePath.EndsWith("/Protected/OrdineCliente.aspx"), "login leads back to the order form")
         Check(b.GridKeys("rgOrdine").SequenceEqual(guide.Keys), "the guide of the customer's articles")
         Toolbar(b, "Save", Edits(b, "1", "Quantita", "2", "1", "Nota", "urgent", "5", "QtaMisura", "1.2", "6", "QtaMisura", "2.5"))

@@ -32,7 +32,7 @@ Public Class OrdersListTests
     Public Shared Sub ProvisionalOrderOpensEditableWithItsRows()
         Dim b As New Browser
         b.Get("Protected/OrdineCliente.aspx?ID=16")
-        b.Post(New Dictionary(Of String, String) From {{"txtUserName", "C001"}, {"txtUserPwd", "bar001"}}, b.Field("rbConferma"))
+        SignIn(b, "C001", "bar001")
         Check(b.Html.Contains(String.Format(Db.Text(10000096, 1), 16, "14/11/2026")), "after login, the title of the order asked for")
         Dim grid = b.Field("rgOrdine"), f = b.Form()
         Check(f($"{grid}$b$1$Quantita") = "6" AndAlso f($"{grid}$b$5$QtaMisura") = "0.75" AndAlso f(b.Field("hfEnableEdit")) = "1",
@@ -53,7 +53,7 @@ Public Class OrdersListTests
         Dim b As New Browser
         b.Get("Protected/OrdiniClienti.aspx")
         Check(b.Url.AbsolutePath.EndsWith("/LoginCliente.aspx") AndAlso b.Url.Query.Contains("ReturnUrl"), "no session: login with ReturnUrl")
-        b.Post(New Dictionary(Of String, String) From {{"txtUserName", "C001-D01"}, {"txtUserPwd", "duomo01"}}, b.Field("rbConferma"))
+        SignIn(b, "C001-D01", "duomo01")
         Check(b.Url.AbsolutePath.EndsWith("/Protected/OrdiniClienti.aspx"), "back to the list after login")
         Check(b.GridKeys("rgOrdini").SequenceEqual(OrderIDs("t.IDClienteFattDest = @p0", 1).Take(10)), "only the destination's orders")
         Check(Not b.Html.Contains(Db.Text(10000111, 1)), "no destination column for a destination login")

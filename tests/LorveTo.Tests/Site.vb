@@ -9,9 +9,14 @@ Public Module Site
     Public Function Login(user As String, password As String, Optional language As String = "it-IT") As Browser
         Dim b As New Browser(language)
         b.Get("LoginCliente.aspx")
-        b.Post(New Dictionary(Of String, String) From {{"txtUserName", user}, {"txtUserPwd", password}}, b.Field("rbConferma"))
+        SignIn(b, user, password)
         Return b
     End Function
+
+    ''' <summary>Fills in and confirms the login page the browser is on (the one a protected page redirected to).</summary>
+    Public Sub SignIn(b As Browser, user As String, password As String)
+        b.Post(New Dictionary(Of String, String) From {{"txtUserName", user}, {"txtUserPwd", password}}, b.Field("rbConferma"))
+    End Sub
 
     ''' <summary>Batch edits of the order form's grid: article ID, column, value, ...</summary>
     Public Function Edits(b As Browser, ParamArray cells() As String) As Dictionary(Of String, String)
