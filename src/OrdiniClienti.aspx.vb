@@ -2,7 +2,6 @@ Imports Sydadex.Base.Enumerati
 Imports Sydadex.Doc
 Imports Sydadex.Anag
 Imports Telerik.Web.UI
-Imports Telerik.Web.UI.RadCalendarDayView
 
 Public Class OrdiniClienti
     Inherits System.Web.UI.Page

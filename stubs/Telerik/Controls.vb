@@ -168,7 +168,3 @@ Public Class RadDatePicker
     Private Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
     End Sub
 End Class
-
-' Named only by an Imports line of OrdiniClienti.aspx.vb.
-Public NotInheritable Class RadCalendarDayView
-End Class
