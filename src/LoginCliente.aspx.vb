@@ -17,7 +17,7 @@ Public Class LoginCliente
 
     Private Function GetLocString(Codice As Integer) As String
         If _LocStrings Is Nothing Then
-            If Session("LocStrings") Is Nothing Then
+            If Session(PageMethods.Key_LocStrings) Is Nothing Then
                 Dim Lng As Lingua = Lingua.Italiano
                 If HttpContext.Current.Request.UserLanguages IsNot Nothing Then
                     If Not HttpContext.Current.Request.UserLanguages(0).ToUpper().StartsWith("IT") Then
@@ -25,9 +25,9 @@ Public Class LoginCliente
                     End If
                 End If
                 _LocStrings = New LocStrings(My.Settings.DBParams, Lng)
-                Session("LocStrings") = _LocStrings
+                Session(PageMethods.Key_LocStrings) = _LocStrings
             Else
-                _LocStrings = Session("LocStrings")
+                _LocStrings = Session(PageMethods.Key_LocStrings)
             End If
         End If
         Return _LocStrings.GetText(Codice, Nothing)

@@ -689,13 +689,13 @@ Public Class OrdineCliente
 #End Region
 
     Private Sub Page_Init(sender As Object, e As EventArgs) Handles Me.Init
-        If Me.Session("IDClienteFatt") Is Nothing OrElse CInt(Me.Session("IDClienteFatt")).Equals(0) Then
+        If Me.Session(PageMethods.Key_IDClienteFatt) Is Nothing OrElse CInt(Me.Session(PageMethods.Key_IDClienteFatt)).Equals(0) Then
             Me.Response.Redirect($"~\LoginCliente.aspx?ReturnUrl=~%2fProtected%2fOrdineCliente.aspx?ID={If(Me.Request.QueryString("ID"), "-1")}")
             Exit Sub
         End If
 
-        Me._IDClienteFatt = CInt(Me.Session("IDClienteFatt"))
-        Me._ClienteFatt = DirectCast(Me.Session("ClienteFatt"), Anag.ClientiFatt.ClienteFatt)
+        Me._IDClienteFatt = CInt(Me.Session(PageMethods.Key_IDClienteFatt))
+        Me._ClienteFatt = DirectCast(Me.Session(PageMethods.Key_ClienteFatt), Anag.ClientiFatt.ClienteFatt)
     End Sub
 
     Protected Sub Page_Load(sender As Object, e As System.EventArgs) Handles Me.Load

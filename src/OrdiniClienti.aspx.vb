@@ -29,7 +29,7 @@ Public Class OrdiniClienti
         ' Reuses a table already in session under Destinazioni; otherwise queries this customer's
         ' destinations, ordered by description.
         If Session("Destinazioni") Is Nothing Then
-            Using cf As New ClienteFattDestinazioni(My.MySettings.Default.DBParams)
+            Using cf As New ClienteFattDestinazioni(My.Settings.DBParams)
                 Dim strWhere As String = String.Format("{0} = {1}", ClienteFattDestinazioni.ColName.IDClienteFatt, _IDClienteFatt)
                 Dim strOrder As String = ClienteFattDestinazioni.ColName.Descrizione
                 Dim dt As DataTable = cf.ItemList(
@@ -82,7 +82,7 @@ Public Class OrdiniClienti
         ' Newest orders first; orders on the same date go by number, highest first.
         Dim sort As String = String.Format("{0} DESC, {1} DESC", DocVendTestate.ColName.Data, DocVendTestate.ColName.Numero)
 
-        Using obj As New DocVendTestate(My.MySettings.Default.DBParams)
+        Using obj As New DocVendTestate(My.Settings.DBParams)
 
             ' Only the IDs of the requested page are fetched here; full rows are then loaded for
             ' just those IDs.
@@ -176,22 +176,22 @@ Public Class OrdiniClienti
 
         ' A missing customer, or ID 0, sends the user to login with a return URL back to this
         ' page.
-        If Session("IDClienteFatt") Is Nothing OrElse CInt(Session("IDClienteFatt")).Equals(0) Then
+        If Session(PageMethods.Key_IDClienteFatt) Is Nothing OrElse CInt(Session(PageMethods.Key_IDClienteFatt)).Equals(0) Then
             Response.Redirect("~\LoginCliente.aspx?ReturnUrl=~%2fProtected%2fOrdiniClienti.aspx")
             Exit Sub
         Else
-            _IDClienteFatt = CInt(Session("IDClienteFatt"))
+            _IDClienteFatt = CInt(Session(PageMethods.Key_IDClienteFatt))
             ' When the session has none, a new ClienteFatt is used instead of Nothing, so InitUI
             ' can read its members.
-            _ClienteFatt = If(Session("ClienteFatt") Is Nothing,
+            _ClienteFatt = If(Session(PageMethods.Key_ClienteFatt) Is Nothing,
                               New ClientiFatt.ClienteFatt,
-                              DirectCast(Session("ClienteFatt"), ClientiFatt.ClienteFatt))
+                              DirectCast(Session(PageMethods.Key_ClienteFatt), ClientiFatt.ClienteFatt))
             ' This is re-read from session on every request, postbacks included. -1 means all
             ' destinations, and a missing entry converts to 0.
-            IDClienteFattDest = CInt(Session("IDClienteFattDest"))
-            _ClienteFattDestinazione = If(Session("ClienteFattDest") Is Nothing,
+            IDClienteFattDest = CInt(Session(PageMethods.Key_IDClienteFattDest))
+            _ClienteFattDestinazione = If(Session(PageMethods.Key_ClienteFattDest) Is Nothing,
                                           New ClienteFattDestinazioni.ClienteFattDestinazione,
-                                          DirectCast(Session("ClienteFattDest"), ClienteFattDestinazioni.ClienteFattDestinazione))
+                                          DirectCast(Session(PageMethods.Key_ClienteFattDest), ClienteFattDestinazioni.ClienteFattDestinazione))
         End If
 
     End Sub
