@@ -87,7 +87,7 @@ Public Class OrdineCliente
     Private Sub FillDropDownToolBarFilterReparto()
         Using rp As New Anag.RepartiProd(My.Settings.DBParams)
             Dim Fields() As String = {"IDRepProd", "Codice", "Descrizione"}
-            Dim Conditions As String = String.Format("{0} = -1", "IDPV")
+            Dim Conditions As String = "IDPV = -1"
 
             ddlToolBarFilterReparto.DataValueField = "IDRepProd"
             ddlToolBarFilterReparto.DataTextField = "Descrizione"
@@ -113,7 +113,7 @@ Public Class OrdineCliente
         Using c As New Anag.Classi(My.Settings.DBParams)
             Dim IDCategoria As Integer
             If Not Integer.TryParse(ddlToolBarFilterCategoria.SelectedValue, IDCategoria) Then IDCategoria = -1
-            Dim Conditions As String = String.Format("{0} = {1}", "IDCategoria", IDCategoria)
+            Dim Conditions As String = String.Format("IDCategoria = {0}", IDCategoria)
 
             ddlToolBarFilterClasse.DataValueField = "IDClasse"
             ddlToolBarFilterClasse.DataTextField = "Descrizione"
@@ -138,7 +138,7 @@ Public Class OrdineCliente
         Using sc As New Anag.SottoClassi(My.Settings.DBParams)
             Dim IDClasse As Integer
             If Not Integer.TryParse(ddlToolBarFilterClasse.SelectedValue, IDClasse) Then IDClasse = -1
-            Dim Conditions As String = String.Format("{0} = {1}", "IDClasse", IDClasse)
+            Dim Conditions As String = String.Format("IDClasse = {0}", IDClasse)
 
             ddlToolBarFilterSottoClasse.DataValueField = "IDSottoClasse"
             ddlToolBarFilterSottoClasse.DataTextField = "Descrizione"
@@ -345,7 +345,7 @@ Public Class OrdineCliente
         Using dbt As New Doc.DocVendRighe(My.Settings.DBParams)
             dbt.ClearAllRows(Me.IDDocVendTestata)
 
-            Dim RigheOrdine() As DataRow = Me.DataTableOrdine.Select(String.Format("{0} <> 0 OR {1} <> 0", "Quantita", "QtaMisura"))
+            Dim RigheOrdine() As DataRow = Me.DataTableOrdine.Select("Quantita <> 0 OR QtaMisura <> 0")
 
             For i As Integer = 0 To RigheOrdine.GetUpperBound(0)
                 Dim dr As DataRow = RigheOrdine(i)
@@ -398,7 +398,7 @@ Public Class OrdineCliente
         Dim item As New Doc.DocVendTestate.DocVendTestata
 
         With Me.DataTableOrdine
-            Dim oImponibileTot As Object = .Compute($"SUM({"Imponibile"})", $"{"Imponibile"} <> 0")
+            Dim oImponibileTot As Object = .Compute("SUM(Imponibile)", "Imponibile <> 0")
             Dim ImponibileTot As Decimal
             If (oImponibileTot Is Nothing) OrElse IsDBNull(oImponibileTot) Then
                 ImponibileTot = 0D
@@ -406,7 +406,7 @@ Public Class OrdineCliente
                 ImponibileTot = CDec(oImponibileTot)
             End If
 
-            Dim oTotaleTot As Object = .Compute($"SUM({"Totale"})", $"{"Totale"} <> 0")
+            Dim oTotaleTot As Object = .Compute("SUM(Totale)", "Totale <> 0")
             Dim TotaleTot As Decimal
             If (oTotaleTot Is Nothing) OrElse IsDBNull(oTotaleTot) Then
                 TotaleTot = 0D
@@ -549,7 +549,7 @@ Public Class OrdineCliente
             Dim Msg As String = String.Empty
             Dim listMsg As New Collections.ObjectModel.Collection(Of String)
             'Gestione Esaurimento
-            Dim rows() As DataRow = dt.Select($"CodErr = 1")
+            Dim rows() As DataRow = dt.Select("CodErr = 1")
             If rows.Count > 0 Then
                 For i As Integer = 0 To rows.GetUpperBound(0)
                     Dim dr As DataRow = rows(i)
@@ -561,7 +561,7 @@ Public Class OrdineCliente
             End If
 
             'Gestione Non Vendibile
-            rows = dt.Select($"CodErr = 2")
+            rows = dt.Select("CodErr = 2")
             If rows.Count > 0 Then
                 For i As Integer = 0 To rows.GetUpperBound(0)
                     Dim dr As DataRow = rows(i)
