@@ -135,8 +135,8 @@ Public Class LoginCliente
 
             Session(PageMethods.Key_LocStrings) = Nothing
 
-            Dim cookie2 As HttpCookie = New HttpCookie(FormsAuthentication.FormsCookieName, EncryptedRef)
-            Response.Cookies.Add(cookie2)
+            Dim AuthCookie As New HttpCookie(FormsAuthentication.FormsCookieName, EncryptedRef)
+            Response.Cookies.Add(AuthCookie)
             Response.Redirect(FormsAuthentication.GetRedirectUrl(txtUserName.Text.Trim, False), False)
 
         End If

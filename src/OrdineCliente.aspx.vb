@@ -225,7 +225,7 @@ Public Class OrdineCliente
 
         For Each command As GridBatchEditingCommand In e.Commands
             Dim newValues As Hashtable = command.NewValues
-            Dim Quantita As Decimal = CDec(If(newValues("Quantita") Is Nothing, 0, CInt(newValues("Quantita"))))
+            Dim Quantita As Decimal = If(newValues("Quantita") Is Nothing, 0, CInt(newValues("Quantita")))
             Dim QtaMisura As Decimal = If(newValues("QtaMisura") Is Nothing, 0D, CDec(newValues("QtaMisura")))
             Dim IDArt As Integer = Integer.Parse(command.Item("IDArt").Text)
 
@@ -415,7 +415,7 @@ Public Class OrdineCliente
             End If
 
             If Not Me.rdpDataConsegna.SelectedDate.HasValue Then
-                Me.rdpDataConsegna.SelectedDate = CDate(Now.Date.AddDays(1))
+                Me.rdpDataConsegna.SelectedDate = Now.Date.AddDays(1)
             End If
 
             Using dbt As New Doc.DocVendTestate(My.Settings.DBParams)
@@ -516,8 +516,7 @@ Public Class OrdineCliente
                 Me.SaveRows()
 
                 If ShowMsg Then
-                    Dim Msg As String = "Ordine Salvato."
-                    ShowDialog(Msg, MsgType.Info)
+                    ShowDialog("Ordine Salvato.", MsgType.Info)
                     Me.rgOrdine.Rebind()
                 End If
             End Using
@@ -528,9 +527,9 @@ Public Class OrdineCliente
         Me.Save(False)
 
         If Me.rdpDataConsegna.SelectedDate Is Nothing Then
-            Me.rdpDataConsegna.SelectedDate = CDate(Now.Date.AddDays(1))
-        ElseIf Me.rdpDataConsegna.SelectedDate < CDate(Now.Date.AddDays(1)) Then
-            ShowDialog(String.Format(Me._PageMethods.GetLocString(20000050, Me._PageMethods.GetLinguaClienteFatt(Me.Session), Me.Session, "<br>"), CDate(Now.Date.AddDays(1)).ToString("dd/MM/yyyy")), MsgType.Error)
+            Me.rdpDataConsegna.SelectedDate = Now.Date.AddDays(1)
+        ElseIf Me.rdpDataConsegna.SelectedDate < Now.Date.AddDays(1) Then
+            ShowDialog(String.Format(Me._PageMethods.GetLocString(20000050, Me._PageMethods.GetLinguaClienteFatt(Me.Session), Me.Session, "<br>"), Now.Date.AddDays(1).ToString("dd/MM/yyyy")), MsgType.Error)
             Exit Sub
         End If
 
@@ -730,7 +729,7 @@ Public Class OrdineCliente
                 DescrClienteFattDest = If(rowCFD.ID = -1, String.Empty, $" ({rowCFD.Descrizione}) ")
 
                 Me.rdpDataConsegna.FocusedDate = Now
-                Me.rdpDataConsegna.SelectedDate = CDate(Now.Date.AddDays(1))
+                Me.rdpDataConsegna.SelectedDate = Now.Date.AddDays(1)
 
                 Me.lblPageTitle.Text = $"{RagSoc}{DescrClienteFattDest}- {Me._PageMethods.GetLocString(10000095, Lingua, Me.Session, "<br>")}"
             Else
@@ -745,7 +744,7 @@ Public Class OrdineCliente
                     Me.lblValTotale.Text = (item.Imponibile + item.Imposta).ToString("#,##0.00")
 
                     Me.rdpDataConsegna.FocusedDate = Now
-                    Me.rdpDataConsegna.SelectedDate = CDate(item.DataCons)
+                    Me.rdpDataConsegna.SelectedDate = item.DataCons
                     Me.rdpDataConsegna.Enabled = EnableEdit
 
                     Dim rowCFD As Anag.ClienteFattDestinazioni.ClienteFattDestinazione = Me.GetClienteFattDest(item.IDClienteFattDest)

@@ -62,7 +62,7 @@ Friend Class PageMethods
 
             Return Lingua
         Else
-            Return CType(CType(Session(Key_LinguaClienteFatt), Int16), Lingua)
+            Return CType(Session(Key_LinguaClienteFatt), Lingua)
         End If
 
     End Function
