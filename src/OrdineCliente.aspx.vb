@@ -347,9 +347,7 @@ Public Class OrdineCliente
 
             Dim RigheOrdine() As DataRow = Me.DataTableOrdine.Select("Quantita <> 0 OR QtaMisura <> 0")
 
-            For i As Integer = 0 To RigheOrdine.GetUpperBound(0)
-                Dim dr As DataRow = RigheOrdine(i)
-
+            For Each dr As DataRow In RigheOrdine
                 item.SetDefault()
                 item.IDDocVendTestata = Me.IDDocVendTestata
                 item.NumRiga = -1
@@ -550,8 +548,7 @@ Public Class OrdineCliente
             'Gestione Esaurimento
             Dim rows() As DataRow = dt.Select("CodErr = 1")
             If rows.Count > 0 Then
-                For i As Integer = 0 To rows.GetUpperBound(0)
-                    Dim dr As DataRow = rows(i)
+                For Each dr As DataRow In rows
                     listMsg.Add($"<li>{dr("Codice")} - {dr("Descrizione")}</li>")
                 Next
                 Msg = Me._PageMethods.GetLocString(20000049, Me._PageMethods.GetLinguaClienteFatt(Me.Session), Me.Session, "<br>")
@@ -562,8 +559,7 @@ Public Class OrdineCliente
             'Gestione Non Vendibile
             rows = dt.Select("CodErr = 2")
             If rows.Count > 0 Then
-                For i As Integer = 0 To rows.GetUpperBound(0)
-                    Dim dr As DataRow = rows(i)
+                For Each dr As DataRow In rows
                     listMsg.Add($"<li>{dr("Codice")} - {dr("Descrizione")}</li>")
                 Next
                 Msg = Me._PageMethods.GetLocString(20000051, Me._PageMethods.GetLinguaClienteFatt(Me.Session), Me.Session, "<br>")
