@@ -330,9 +330,9 @@ Public Class RadGrid
             Dim v = c.CurrentFilterValue
             If c.CurrentFilterFunction = GridKnownFunction.NoFilter OrElse String.IsNullOrEmpty(v) OrElse Not t.Columns.Contains(c.Field) Then Continue For
             Dim n = "[" & c.Field & "]", s = "CONVERT(" & n & ", 'System.String')"
-            Dim lk = String.Concat(v.Select(Function(ch) If("*%[]".Contains(ch), "[" & ch & "]", If(ch = "'"c, "''", ch.ToString()))))
+            Dim likeText = String.Concat(v.Select(Function(ch) If("*%[]".Contains(ch), "[" & ch & "]", If(ch = "'"c, "''", ch.ToString()))))
             If c.CurrentFilterFunction = GridKnownFunction.Contains Then
-                parts.Add(s & " LIKE '*" & lk & "*'")
+                parts.Add(s & " LIKE '*" & likeText & "*'")
             Else
                 Dim b As Boolean
                 parts.Add(If(t.Columns(c.Field).DataType Is GetType(Boolean) AndAlso Boolean.TryParse(v, b), n & " = " & b.ToString(), s & " = '" & v.Replace("'", "''") & "'"))
@@ -377,9 +377,9 @@ Public Class RadGrid
                 If Not Equals(cmd.NewValues(name), c.Parse(r(j + 1))) Then changed = True
             Next
             If Not changed Then Continue For
-            Dim kn = MasterTableView.DataKeyNames(0)
-            cmd.Item.SetCell(kn, r(0))
-            For Each c In Columns.Where(Function(x) String.Equals(x.Field, kn, StringComparison.OrdinalIgnoreCase))
+            Dim keyName = MasterTableView.DataKeyNames(0)
+            cmd.Item.SetCell(keyName, r(0))
+            For Each c In Columns.Where(Function(x) String.Equals(x.Field, keyName, StringComparison.OrdinalIgnoreCase))
                 cmd.Item.SetCell(c.UniqueName, r(0))
             Next
             _commands.Add(cmd)
