@@ -35,11 +35,11 @@ Public Class RadToolBar
     End Sub
 End Class
 
-Public Class RadToolBarItem
+' An item of a tool bar or panel bar: its Value, and its Text kept in ViewState.
+Public MustInherit Class ControlItem
     Inherits WebControl
 
     Public Property Value As String = ""
-    Public Property IsSeparator As Boolean
 
     Public Property Text As String
         Get
@@ -49,6 +49,12 @@ Public Class RadToolBarItem
             ViewState("t") = value
         End Set
     End Property
+End Class
+
+Public Class RadToolBarItem
+    Inherits ControlItem
+
+    Public Property IsSeparator As Boolean
 
     Protected Overrides Sub Render(w As HtmlTextWriter)
         If IsSeparator Then
@@ -104,19 +110,9 @@ End Class
 
 <ParseChildren(False), PersistChildren(True)>
 Public Class RadPanelItem
-    Inherits WebControl
+    Inherits ControlItem
 
-    Public Property Value As String = ""
     Public Property Expanded As Boolean = True
-
-    Public Property Text As String
-        Get
-            Return If(CStr(ViewState("t")), "")
-        End Get
-        Set(value As String)
-            ViewState("t") = value
-        End Set
-    End Property
 
     Protected Overrides Sub Render(w As HtmlTextWriter)
         w.Write("<div class=""rpiHead"">{0}</div><div class=""rpiBody""{1}>", HttpUtility.HtmlEncode(Text), If(Expanded, "", " style=""display:none"""))
